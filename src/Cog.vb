@@ -23,8 +23,9 @@ Public Class Cog
         Helper = TVcore.Scene.CreateMeshBuilder()
         Helper.CreateBox(1, 1, 1)
         Helper.Enable(False)
-        ' w = 1 makes the starting rotation the identity.
+        ' w = 1 makes the starting rotation the identity, and the scale starts at 1.
         Quat.w = 1
+        Sca = New TV_3DVECTOR(1, 1, 1)
     End Sub
 
     Public Sub ConnectTo(ByVal pcog As Cog)

@@ -160,9 +160,9 @@ Module Egads
                     MonsterScale = 1
                 End If
 
-            Case "Stuff"
+            Case "Stuff", "Block"
                 LoadObject(stringbreak(3))
-            Case "Hat", "Sword", "Shield"
+            Case "Hat", "Sword", "Shield", "Item"
                 LoadObject(stringbreak(3))
         End Select
     End Sub

@@ -314,7 +314,7 @@ Module Input
     ''' ignored. Dividing by snap*100 and keeping two decimals snaps to multiples of snap. For
     ''' example, with snap 0.5 and p.x 12.3: 12.3/50 = 0.246, which rounds to 0.25, giving 12.5.
     ''' </summary>
-    Private Function ptrim(ByVal p As TV_3DVECTOR, ByVal snap As TV_3DVECTOR) As TV_3DVECTOR
+    Public Function ptrim(ByVal p As TV_3DVECTOR, ByVal snap As TV_3DVECTOR) As TV_3DVECTOR
         Dim tog As Boolean
         If snap.x = 0 Then
             tog = False

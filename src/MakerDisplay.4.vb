@@ -90,9 +90,10 @@ Partial Public Class MakerDisplay
     End Sub
 
     Private Sub Export_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Export.Click
-        ' MakeChange and Undo bracket the export. Undo runs whether the dialog is confirmed or
-        ' cancelled, so the two calls stay paired.
-        MakeChange()
+        ' The export moves every part to the origin, so the creation is reloaded from this
+        ' snapshot afterwards, whether the dialog is confirmed or cancelled.
+        Dim before As String = SaveString()
+        Dim Lock As Boolean = islocked
         SaveFileDialog1 = New SaveFileDialog
         SaveFileDialog1.RestoreDirectory = True
         SaveFileDialog1.Filter = "X Files (*.x)|*.x"
@@ -108,7 +109,9 @@ Partial Public Class MakerDisplay
                 MsgBox("Successful Export")
             End Try
         End If
-        Undo()
+        ClearMonster()
+        LoadfromString(before)
+        setlock(Lock)
     End Sub
 
     Private Sub ToolStripButton5_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButton5.Click
@@ -180,7 +183,7 @@ Partial Public Class MakerDisplay
             Else
                 ' The bone is reset to its base position first, so the move starts from the base
                 ' pose and not from the bone's current one.
-                Objects(msphere.connectid).Bone(msphere.conboneid) = Objects(msphere.connectid).basebonepos(msphere.conboneid)
+                Objects(msphere.connectid).boneposition(msphere.conboneid) = Objects(msphere.connectid).basebonepos(msphere.conboneid)
                 Objects(msphere.connectid).MoveBone(msphere.conboneid, vec)
 
             End If

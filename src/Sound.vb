@@ -4,6 +4,13 @@ Imports Microsoft.DirectX.DirectSound
 Module Sound
     Public vol As Single = -1000.0
     Public fadeout As Boolean
+    ''' <summary>
+    ''' Makes the sound device and the buffer description that setsoundfile hands to every buffer.
+    ''' </summary>
+    Sub SoundInitialization()
+        SoundDev = New Device()
+        MusicDisc = New BufferDescription()
+    End Sub
     Sub GenBlankSound()
 
     End Sub

@@ -88,7 +88,7 @@ Module control
         If Not islocked = True Then
             If msphere.connectedparticle = 0 Then
                 If msphere.connectid <> 0 And msphere.conboneid <> 0 Then
-                    Dim cur As TV_3DVECTOR = monsterstuff.Objects(msphere.connectid).get_bonescale(msphere.conboneid)
+                    Dim cur As TV_3DVECTOR = monsterstuff.Objects(msphere.connectid).bonescale(msphere.conboneid)
                     Dim t As TV_3DVECTOR
 
                     Select Case action
@@ -102,7 +102,7 @@ Module control
                             t = TVcore.globals.Vector3(xdist + cur.x, xdist + cur.y, xdist + cur.z)
                     End Select
 
-                    monsterstuff.Objects(msphere.connectid).set_bonescale(msphere.conboneid, t)
+                    monsterstuff.Objects(msphere.connectid).bonescale(msphere.conboneid) = t
                 Else
                     If msphere.connectid <> 0 Then
                         ' Makes the current scales the base, so each call adds one snapped xdist.

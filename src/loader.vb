@@ -55,7 +55,7 @@ Module Loader
             End If
 
             ' The fields are 0 name, 1 creator, 2 type and 3 object text. Monster adds animations
-            ' in 4, Stuff and Block keep the scale in 5, and hats keep a slot number in 4. With no
+            ' in 4, Stuff and Block keep the scale in 5, and hats keep a slot number in 5. With no
             ' StartData line the split yields one field, so filedata(1) throws into the handler
             ' below.
             Dim filedata() As String = startdata.Split("~"c)
@@ -98,11 +98,11 @@ Module Loader
 
                 Case Else ' So a hat thing 
                     LoadObject(filedata(3))
-                    ' Only a record of exactly five fields carries a slot. A value other than 0, 1
-                    ' or 2 leaves the radio buttons as they were.
-                    If filedata.Length = 5 Then
+                    ' Only a record of exactly six fields carries a slot, in field 5. A value other
+                    ' than 0, 1 or 2 leaves the radio buttons as they were.
+                    If filedata.Length = 6 Then
 
-                        Select Case Val(filedata(4))
+                        Select Case Val(filedata(5))
                             Case 0
                                 MakerDisplay.RadioButton1.Checked = True
                             Case 1
@@ -125,6 +125,7 @@ Module Loader
             ' The bar works in quarter steps, so a scale of 1.5 puts it at 6.
             MakerDisplay.ScaleBar.Value = theScale * 4
             Setscale(theScale)
+            dohistory = True : MakeChange()
 
 
         Catch ex As Exception
@@ -193,14 +194,13 @@ Module Loader
             Dim pos As TV_3DVECTOR
             Dim lll As TV_3DQUATERNION
             Dim sca As TV_3DVECTOR
-            ' Each part record is a fixed run of lines: parent, key, actor file, a skipped line,
-            ' colours, texture, position, rotation, scale, bone count and bones. Reads must stay
-            ' in this order.
+            ' Each part record is a fixed run of lines: key, parent, actor file, colours, texture,
+            ' position, rotation, scale, bone count and bones. Reads must stay in this order.
             For objectc = 1 To objectcount
                 'Get the stuff and parent #
                 'Import it, set it and connect it.
-                parents = Fix(Val(dofile.ReadLine))
                 gtx = Fix(Val(dofile.ReadLine()))
+                parents = Fix(Val(dofile.ReadLine))
                 Dim astuff As New things(gtx)
                 tmp = dofile.ReadLine
                 astuff.ActorCreate(AppPath & "\TVA\" & tmp)
@@ -208,7 +208,6 @@ Module Loader
                 'get the materials
                 Dim mats() As String
                 Dim make, teamstr, ddsstring As String
-                make = dofile.ReadLine
                 teamstr = dofile.ReadLine
                 ddsstring = dofile.ReadLine
                 Dim alight As Integer
@@ -366,8 +365,7 @@ Module Loader
 
             dofile.Close()
         End SyncLock
-        dohistory = True
-        MakeChange()
+        dohistory = False
 
 
 
@@ -396,6 +394,10 @@ Module Loader
             For objectc = 1 To objectcount
                 'Get the stuff and parent #
                 'Import it, set it and connect it.
+                ' VB's + with a string and a number adds numerically, so an id line "3" with
+                ' whatcount 12 gives key 15. A non-numeric id line throws here instead of reading
+                ' as 0.
+                gtx = Fix(Val(dofile.ReadLine() + whatcount))
                 parents = Fix(Val(dofile.ReadLine))
                 ' Parent 0 marks a root part and must stay 0. Other parents get the same offset as
                 ' the keys, so file parent 1 becomes 13 when whatcount is 12.
@@ -403,10 +405,6 @@ Module Loader
                     parents = parents + whatcount
                 End If
 
-                ' VB's + with a string and a number adds numerically, so an id line "3" with
-                ' whatcount 12 gives key 15. A non-numeric id line throws here instead of reading
-                ' as 0.
-                gtx = Fix(Val(dofile.ReadLine() + whatcount))
                 Dim astuff As New things(gtx)
                 tmp = dofile.ReadLine
                 astuff.ActorCreate(AppPath & "\TVA\" & tmp)
@@ -414,7 +412,6 @@ Module Loader
                 'get the materials
                 Dim mats() As String
                 Dim make, teamstr, ddsstring As String
-                make = dofile.ReadLine
                 teamstr = dofile.ReadLine
                 ddsstring = dofile.ReadLine
                 Dim alight As Integer
@@ -501,6 +498,7 @@ Module Loader
                 Dim mats() As String
                 Dim make As String
                 parent = Val(dofile.ReadLine)
+                If parent <> 0 Then parent = parent + whatcount
                 emit = New Emit(dofile.ReadLine)
 
 

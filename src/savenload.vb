@@ -147,7 +147,7 @@ Module savenload
                     If otherbone.StartsWith("Bone") Then
                         bob = bob + otherbone + vbCrLf
 
-                        pos = Animation.ptrim(temp.Value.Item(zy))
+                        pos = Animation.ptrim(temp.Value.boneposition(zy))
                         quat = Animation.qtrim(temp.Value.bonequat(zy))
                         TVcore.tvMath.TVQuaternionNormalize(quat, quat)
 
@@ -205,7 +205,7 @@ Module savenload
                 If otherbone.StartsWith("Bone") Then
                     bob = bob + otherbone + vbCrLf
 
-                    pos = Animation.ptrim(temp.Item(zy))
+                    pos = Animation.ptrim(temp.boneposition(zy))
                     quat = Animation.qtrim(temp.bonequat(zy))
                     TVcore.tvMath.TVQuaternionNormalize(quat, quat)
 

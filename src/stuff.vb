@@ -217,11 +217,11 @@ Public Module stuff
             For Each bn As KeyValuePair(Of Integer, TVMesh) In monsterstuff.Objects(msphere.connectid).bonecube
                 Dim sp As TV_3DVECTOR = Nothing
                 TVcore.tvMath.TVVec3Add(sp, p, monsterstuff.Objects(msphere.connectid).basebonesca(bn.Key))
-                monsterstuff.Objects(msphere.connectid).set_bonescale(bn.Key, sp)
+                monsterstuff.Objects(msphere.connectid).bonescale(bn.Key) = sp
             Next
         Else
             TVcore.tvMath.TVVec3Add(p, p, monsterstuff.Objects(msphere.connectid).basebonesca(msphere.conboneid))
-            monsterstuff.Objects(msphere.connectid).set_bonescale(msphere.conboneid, p)
+            monsterstuff.Objects(msphere.connectid).bonescale(msphere.conboneid) = p
         End If
     End Sub
 
@@ -244,9 +244,9 @@ Public Module stuff
         Else
 
 
-            monsterstuff.Objects(msphere.connectid).set_bonequat(msphere.conboneid, monsterstuff.Objects(msphere.connectid).baseboneq(msphere.conboneid))
-            TVcore.tvMath.TVQuaternionMultiply(q, q, monsterstuff.Objects(msphere.connectid).get_bonequat(msphere.conboneid))
-            monsterstuff.Objects(msphere.connectid).set_bonequat(msphere.conboneid, q)
+            monsterstuff.Objects(msphere.connectid).bonequat(msphere.conboneid) = monsterstuff.Objects(msphere.connectid).baseboneq(msphere.conboneid)
+            TVcore.tvMath.TVQuaternionMultiply(q, q, monsterstuff.Objects(msphere.connectid).bonequat(msphere.conboneid))
+            monsterstuff.Objects(msphere.connectid).bonequat(msphere.conboneid) = q
         End If
     End Sub
 

@@ -555,6 +555,7 @@ Public Class things
     Public Sub setbase()
         basepos = Position
         baseq = Quaternion
+        basesca = actor.GetScale
         For Each ba As KeyValuePair(Of Integer, TVMesh) In bonecube
             basebonesca(ba.Key) = bonescale(ba.Key)
             basebonepos(ba.Key) = boneposition(ba.Key)
