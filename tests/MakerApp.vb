@@ -28,6 +28,30 @@ Public Class MakerApp
         Form.Invoke(action)
     End Sub
 
+    ''' <summary>
+    ''' An empty Monster with no history, nothing selected, the editor unlocked, the pointer over
+    ''' the view and the camera looking at the origin from its starting angle.
+    ''' </summary>
+    Public Shared Sub Fresh()
+        Form.stopothertimers()
+        selectobject(0)
+        ClearMonster()
+        ClearHistory()
+        Loader.FileType = "Monster"
+        setlock(False)
+        TVcore.onscreen = True
+        Input.button1 = False
+        Input.rotate = 45 : Input.rotate2 = 45 : TVcore.autocamzoomplus = 0 : TVcore.FocusHeight = 0
+        TVcore.camerafocusnode.SetPosition(0, 0, 0)
+        MoveTheCamera()
+    End Sub
+
+    ''' <summary>Points at pixel (x, y) of the view, as a fraction of its size.</summary>
+    Public Shared Sub PointAt(ByVal x As Single, ByVal y As Single)
+        Input.tmpMouseX = CInt(Form.Display.ClientSize.Width * x)
+        Input.tmpMouseY = CInt(Form.Display.ClientSize.Height * y)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Form.BeginInvoke(New Action(AddressOf Application.ExitThread))
     End Sub
