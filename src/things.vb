@@ -224,13 +224,13 @@ Public Class things
         basebone.SetOverlay(True)
     End Sub
     ''' <summary>
-    ''' This only ever hides handles. When v is True and the animate timer is running, the handles
+    ''' Shows or hides the handles. When v is True and the animate timer is running, the handles
     ''' are left as they are.
     ''' </summary>
     Public Sub togglebones(ByVal v As Boolean)
         If My.Forms.MakerDisplay.AnimateTimer.Enabled = False Or v = False Then
             For Each bob As KeyValuePair(Of Integer, TVMesh) In bonecube
-                bob.Value.Enable(False)
+                bob.Value.Enable(v)
             Next bob
         End If
     End Sub

@@ -52,6 +52,32 @@ Public Class MakerApp
         Input.tmpMouseY = CInt(Form.Display.ClientSize.Height * y)
     End Sub
 
+    ''' <summary>Points at the first pixel of the view where a click picks the mesh or actor of
+    ''' that name, as Collide picks; False when none does.</summary>
+    Public Shared Function Aim(ByVal name As String) As Boolean
+        For y As Integer = 0 To Form.Display.ClientSize.Height Step 3
+            For x As Integer = 0 To Form.Display.ClientSize.Width Step 3
+                Input.tmpMouseX = x : Input.tmpMouseY = y
+                If Collide() Then
+                    Dim r As TVCollisionResult = TVcore.CollisionResult
+                    If r.GetCollisionObjectType = CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH AndAlso r.GetCollisionMesh.GetMeshName = name Then Return True
+                    If r.GetCollisionObjectType = CONST_TV_OBJECT_TYPE.TV_OBJECT_ACTOR AndAlso r.GetCollisionActor.GetName = name Then Return True
+                End If
+            Next
+        Next
+        Return False
+    End Function
+
+    ''' <summary>Presses or releases a key on the real keyboard of the display (xdotool); call it
+    ''' outside Run, so the UI thread takes the key message.</summary>
+    Public Shared Sub Key(ByVal state As String, ByVal key As String)
+        Dim info As New ProcessStartInfo("xdotool", "search --name ""^Maker"" windowfocus --sync " & state & " " & key) With {.UseShellExecute = False}
+        Using p As Process = Process.Start(info)
+            p.WaitForExit()
+        End Using
+        Thread.Sleep(300)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Form.BeginInvoke(New Action(AddressOf Application.ExitThread))
     End Sub

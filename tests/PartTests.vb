@@ -33,3 +33,111 @@ Public Class PartTests
                      End Sub)
     End Sub
 End Class
+
+<Collection("Maker")>
+Public Class PickTests
+    Private Shared Sub Click()
+        Input.globalclickup = True
+        ClickonMonsterSphereCheck()
+        Input.globalclickup = False
+    End Sub
+
+    ''' <summary>Presses where the pointer is, moves it dx pixels and releases, as the timer
+    ''' frames of a gizmo drag do.</summary>
+    Private Shared Sub Drag(ByVal dx As Integer)
+        Input.button1 = True
+        ClickonMonsterSphereCheck()
+        Input.tmpMouseX += dx
+        ClickonMonsterSphereCheck()
+        Input.button1 = False
+        Click()
+    End Sub
+
+    <Fact>
+    Public Sub ClickingSelectsAPartThenOneOfItsBoneHandles()
+        MakerApp.Run(Sub()
+                         MakerApp.Fresh()
+                         Dim body As things = PartTests.DropPart("Body.tva", 0.5, 0.5)
+                         selectobject(0)
+                         MakerApp.PointAt(0.5, 0.5)
+                         Click()
+                         Assert.Equal(body.index, selectedobject)
+                         Assert.Equal(CStr(body.A.GetPosition.y), MakerApp.Form.TextBox4.Text)
+                         Base()
+                         Assert.True(MakerApp.Aim("br:" & body.index & ":1"))
+                         Click()
+                         Assert.Equal(1, msphere.conboneid)
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DraggingTheGizmoMovesTurnsAndWithShiftScales()
+        MakerApp.Run(Sub()
+                         MakerApp.Fresh()
+                         Dim body As things = PartTests.DropPart("Body.tva", 0.5, 0.5)
+                         Base()
+                         Dim start As TV_3DVECTOR = body.Position
+                         Assert.True(MakerApp.Aim("z"))
+                         Drag(200)
+                         Assert.NotEqual(start.x, body.Position.x)
+                         Base()
+                         Assert.True(MakerApp.Aim("csy"))
+                         Drag(60)
+                         Assert.Equal(60, body.A.GetRotation.y, 1)
+                         Base()
+                         Assert.True(MakerApp.Aim("y"))
+                     End Sub)
+        MakerApp.Key("keydown", "shift")
+        Try
+            MakerApp.Run(Sub()
+                             Dim body As things = Objects(selectedobject)
+                             Drag(200)
+                             Assert.True(body.bonescale(1).y > 1)
+                             Dim s As TV_3DVECTOR = body.A.GetScale
+                             Assert.Equal({1.0F, 1.0F, 1.0F}, {s.x, s.y, s.z})
+                         End Sub)
+        Finally
+            MakerApp.Key("keyup", "shift")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DeleteKeyRemovesTheSelectedPart()
+        MakerApp.Run(Sub()
+                         MakerApp.Fresh()
+                         PartTests.DropPart("Body.tva", 0.5, 0.5)
+                         monsterinput()
+                     End Sub)
+        MakerApp.Key("keydown", "Delete")
+        MakerApp.Run(Sub() monsterinput())
+        MakerApp.Key("keyup", "Delete")
+        MakerApp.Run(Sub()
+                         monsterinput()
+                         Assert.Equal(0, Objects.Count)
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub HoldingAPartPicksItUpToSlideOntoAnotherAndCtrlSlidesACopy()
+        MakerApp.Run(Sub()
+                         MakerApp.Fresh()
+                         Dim body As things = PartTests.DropPart("Body.tva", 0.5, 0.5)
+                         Dim head As things = PartTests.DropPart("Head.tva", 0.25, 0.8)
+                         selectobject(0)
+                         Assert.True(MakerApp.Aim(head.A.GetName))
+                         Input.button1 = True
+                         For i As Integer = 0 To 50
+                             ClickonMonsterSphereCheck()
+                         Next
+                         Input.button1 = False
+                         Assert.True(MakerApp.Form.OtherPartPlaceTimer.Enabled)
+                         MakerApp.Form.OtherPartPlaceTimer.Stop()
+                         MakerApp.PointAt(0.5, 0.5)
+                         Input.globalclickup = True
+                         monsterpartslide()
+                         Input.globalclickup = False
+                         MakerApp.Form.Timer1.Stop()
+                         Assert.Equal(body.index, head.Parent)
+                     End Sub)
+    End Sub
+End Class
