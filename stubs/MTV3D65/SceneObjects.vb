@@ -168,6 +168,7 @@ Namespace MTV3D65
         Friend ParentBone As Integer = -1
         Friend Enabled As Boolean = True
         Friend Index As Integer
+        Friend Material, Texture As Integer
 
         Friend Function LocalMatrix() As TV_3DMATRIX
             Return M.Compose(Scl, Rot, Pos)
@@ -289,10 +290,31 @@ Namespace MTV3D65
             If keepWorld AndAlso M.Invert(ParentMatrix(), inv) Then TVMathLibrary.Decompose(M.Multiply(w, inv), Scl, Rot, Pos)
         End Sub
 
-        Public Sub Update()
+        Public Sub SetMaterial(ByVal material As Integer, Optional ByVal group As Integer = -1)
+            Me.Material = material
         End Sub
 
+        Public Sub SetTexture(ByVal texture As Integer, Optional ByVal group As Integer = -1)
+            Me.Texture = texture
+        End Sub
+
+        Public Function GetTexture(Optional ByVal group As Integer = -1) As Integer
+            Return Texture
+        End Function
+
+        Public Sub Update()
+        End Sub
         Public Sub Render()
+        End Sub
+        Public Sub SetAlphaTest(ByVal enable As Boolean, Optional ByVal ref As Integer = 0, Optional ByVal write As Boolean = False)
+        End Sub
+        Public Sub SetBlendingMode(ByVal mode As CONST_TV_BLENDINGMODE)
+        End Sub
+        Public Sub SetCullMode(ByVal mode As CONST_TV_CULLING)
+        End Sub
+        Public Sub SetLightingMode(ByVal mode As CONST_TV_LIGHTINGMODE, Optional ByVal a As Integer = 0, Optional ByVal b As Integer = 0)
+        End Sub
+        Public Sub SetShader(ByVal shader As TVShader)
         End Sub
     End Class
 
@@ -338,7 +360,6 @@ Namespace MTV3D65
         Inherits TVTransformable
         Friend Shape As New Shape
         Friend MeshName As String
-        Friend Material, Texture As Integer
 
         Friend Sub New(ByVal name As String)
             MeshName = name
@@ -407,37 +428,15 @@ Namespace MTV3D65
             Shape.Triangle(num, vertex1, vertex2, vertex3)
         End Sub
 
-        Public Sub SetMaterial(ByVal material As Integer, Optional ByVal group As Integer = -1)
-            Me.Material = material
-        End Sub
-
-        Public Sub SetTexture(ByVal texture As Integer, Optional ByVal group As Integer = -1)
-            Me.Texture = texture
-        End Sub
-
-        Public Function GetTexture(Optional ByVal group As Integer = -1) As Integer
-            Return Texture
-        End Function
-
         Public Sub ComputeNormalsEx(Optional ByVal smooth As Boolean = False)
         End Sub
         Public Sub WeldVertices()
-        End Sub
-        Public Sub SetAlphaTest(ByVal enable As Boolean, Optional ByVal ref As Integer = 0, Optional ByVal write As Boolean = False)
         End Sub
         Public Sub SetAlphaToCoverage(ByVal enable As Boolean)
         End Sub
         Public Sub SetAttachMode(ByVal enable As Boolean, Optional ByVal other As Boolean = False)
         End Sub
-        Public Sub SetBlendingMode(ByVal mode As CONST_TV_BLENDINGMODE)
-        End Sub
-        Public Sub SetCullMode(ByVal mode As CONST_TV_CULLING)
-        End Sub
-        Public Sub SetLightingMode(ByVal mode As CONST_TV_LIGHTINGMODE, Optional ByVal a As Integer = 0, Optional ByVal b As Integer = 0)
-        End Sub
         Public Sub SetOverlay(ByVal enable As Boolean)
-        End Sub
-        Public Sub SetShader(ByVal shader As TVShader)
         End Sub
         Public Sub SetTextureClamping(ByVal enable As Boolean)
         End Sub
@@ -449,7 +448,6 @@ Namespace MTV3D65
         Inherits TVTransformable
         Friend Shape As New Shape
         Friend ActorName As String
-        Friend Material, Texture As Integer
         Friend BoneTrans As New List(Of TV_3DVECTOR)
         Friend BoneRot As New List(Of TV_3DQUATERNION)
         Friend BoneScl As New List(Of TV_3DVECTOR)
@@ -601,35 +599,13 @@ Namespace MTV3D65
             Return mesh
         End Function
 
-        Public Sub SetMaterial(ByVal material As Integer, Optional ByVal group As Integer = -1)
-            Me.Material = material
-        End Sub
-
         Public Function GetMaterial(Optional ByVal group As Integer = -1) As Integer
             Return Material
-        End Function
-
-        Public Sub SetTexture(ByVal texture As Integer, Optional ByVal group As Integer = -1)
-            Me.Texture = texture
-        End Sub
-
-        Public Function GetTexture(Optional ByVal group As Integer = -1) As Integer
-            Return Texture
         End Function
 
         Public Sub ForceMatrixUpdate()
         End Sub
         Public Sub SetActorMode(ByVal mode As CONST_TV_ACTORMODE)
-        End Sub
-        Public Sub SetAlphaTest(ByVal enable As Boolean, Optional ByVal ref As Integer = 0, Optional ByVal write As Boolean = False)
-        End Sub
-        Public Sub SetBlendingMode(ByVal mode As CONST_TV_BLENDINGMODE)
-        End Sub
-        Public Sub SetCullMode(ByVal mode As CONST_TV_CULLING)
-        End Sub
-        Public Sub SetLightingMode(ByVal mode As CONST_TV_LIGHTINGMODE, Optional ByVal a As Integer = 0, Optional ByVal b As Integer = 0)
-        End Sub
-        Public Sub SetShader(ByVal shader As TVShader)
         End Sub
         Public Sub ShowBoundingBox(ByVal show As Boolean)
         End Sub
