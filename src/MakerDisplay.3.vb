@@ -94,16 +94,14 @@ Partial Public Class MakerDisplay
                 Dim selectedpart As Integer = matselection(0)
                 SyncLock monsterstuff.Objects
                     If Monsterstuff.Objects.ContainsKey(selectedpart) Then
-                        seltexture = Monsterstuff.Objects(selectedpart).Texture
-                        matsphere.SetTexture(seltexture)
-
-                        Dim teash As String = TextureFactory.GetTextureInfo(seltexture).Name
+                        Dim teash As String = TextureFactory.GetTextureInfo(Monsterstuff.Objects(selectedpart).Texture).Name
                         Dim teesplit() As String = teash.Split("\")
                         ' Assigning the folder name refills the texture list and selects its first
-                        ' file, and that handler puts a new texture on matsphere. If the folder is
-                        ' already selected, no change event fires and the texture set above stays
-                        ' on matsphere.
+                        ' file, and that handler puts a new texture on matsphere, so the part's
+                        ' texture is put on after it.
                         ComboBox2.SelectedItem = teesplit(0)
+                        seltexture = Monsterstuff.Objects(selectedpart).Texture
+                        matsphere.SetTexture(seltexture)
 
                         ' The duplicate is a separate material, so the color and opacity controls
                         ' change selmat and not the part's own material. The part only gets it
