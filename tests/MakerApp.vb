@@ -79,7 +79,13 @@ Public Class MakerApp
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Form.BeginInvoke(New Action(AddressOf Application.ExitThread))
+        Run(Sub()
+                Form.stopothertimers()
+                Form.Dispose()
+                Application.ExitThread()
+            End Sub)
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
     End Sub
 End Class
 
