@@ -3,14 +3,14 @@ Imports MTV3D65
 Module control
 
     ''' <summary>
-    ''' Moves by xdist along one axis. For an object, setbase saves the current pose and t starts at
-    ''' zero, so xdist itself is the offset. For a bone, t starts at the bone's current position.
+    ''' Moves by xdist along one axis. setbase (or SetBoneBase for a bone) saves the current pose and
+    ''' t starts at zero, so xdist itself is the offset.
     ''' </summary>
     Public Sub controlmovement(ByVal action As String, ByVal xdist As Single)
         Dim t As TV_3DVECTOR
         If msphere.connectedparticle = 0 Then
             If msphere.conboneid <> 0 Then
-                t = monsterstuff.Objects(msphere.connectid)(msphere.conboneid)
+                monsterstuff.Objects(msphere.connectid).SetBoneBase(msphere.conboneid)
             Else
                 If msphere.connectid <> 0 Then
                     monsterstuff.Objects(msphere.connectid).setbase()
@@ -70,6 +70,8 @@ Module control
         End Select
 
         If msphere.connectedparticle = 0 Then
+            ' RotateSelected turns a bone from its base, so the base is first made the current pose.
+            If msphere.conboneid <> 0 Then monsterstuff.Objects(msphere.connectid).SetBoneBase(msphere.conboneid)
             stuff.RotateSelected(q)
         Else
             If msphere.conboneid = 0 Then
