@@ -45,6 +45,8 @@ Public Class Cog
             Parent.Children.Remove(Me)
             Parent = Nothing
             Connected = False
+            ' Unparented, the local values are the global ones, so the part stays where it is.
+            Posi = GlobalPosition : Quat = GlobalQuaternion
         End If
     End Sub
 
