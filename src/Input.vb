@@ -3,8 +3,8 @@ Imports System.Windows.Forms
 Imports System.Math
 
 Module Input
-    Public rotate As Short = 45
-    Public rotate2 As Short = 45
+    Public rotate As Single = 45
+    Public rotate2 As Single = 45
     Public zzoom As Short = 200
     Public zzoommin As Single = 100
     Public zzoommax As Single = 2000
