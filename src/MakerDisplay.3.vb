@@ -404,7 +404,7 @@ Partial Public Class MakerDisplay
     ''' timers are stopped and the editing tools are hidden while the animation panel is shown.
     ''' </summary>
     Public Sub SelectandstartAni(ByVal wa As Integer)
-        msphere.ConnectSphere(0, 0)
+        selectobject(0)
         CurrentAnimation = wa
         stopothertimers()
 
