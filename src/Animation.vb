@@ -942,6 +942,7 @@ skip:
                 tvMath.TVVec3Lerp(pp3, pp1, pp2, 0.5)
                 tvMath.TVVec3Lerp(p1, pp, pp3, 0.5)
                 tempframe.Position = p1
+                tempframe.Scale = Frames(twn).OinFrame(baf.Key).Scale
                 xx.OinFrame.Add(baf.Key, tempframe)
             Next
             Dim mmm As KeyValuePair(Of Integer, PnQ)
@@ -1029,6 +1030,7 @@ skip:
             tvMath.TVVec3Lerp(pp3, pp1, pp2, 0.5)
             tvMath.TVVec3Lerp(p1, pp, pp3, 0.5)
             tempframe.Position = p1
+            tempframe.Scale = Frames(twn).OinFrame(baf.Key).Scale
             xx.OinFrame.Add(baf.Key, tempframe)
         Next
         Dim mmm As KeyValuePair(Of Integer, PnQ)
