@@ -77,6 +77,7 @@ Public Class AnimationTests
                          Assert.Equal(0, body.Position.y)
                          Anis(1) = "none" : checkanimationdata()
                          Assert.Equal(Drawing.Color.DarkRed, f.PictureBox6.BackColor)
+                         f.TabControl1.SelectedTab = f.Parts
                          f.stopothertimers()
                      End Sub)
     End Sub
@@ -124,6 +125,7 @@ Public Class AnimationTests
                          Assert.Equal("blip.wav", Frames(2).soundtomake)
                          Assert.Equal("no sound", Frames(3).soundtomake)
                          f.Button17.PerformClick()
+                         f.TabControl1.SelectedTab = f.Parts
                          f.stopothertimers()
                      End Sub)
     End Sub
