@@ -374,6 +374,7 @@ Module Loader
         ' This is taken before the lock and added to every imported key, so imported parts get
         ' keys after the existing count instead of reusing the file's own numbers.
         Dim whatcount As Integer = monsterstuff.wobjectcount
+        Dim whatparticles As Integer = Effectparticles.ParticleCount
         SyncLock monsterstuff.Objects
 
 
@@ -527,14 +528,17 @@ Module Loader
                 emit.Parent = parent
             Next
 
+            ' Only the parts and emitters read here are attached and put back at their base; the
+            ' ones already there stay where they are.
             For Each obj As KeyValuePair(Of Integer, things) In monsterstuff.Objects
-                If obj.Value.Parent <> 0 And monsterstuff.Objects.ContainsKey(obj.Value.Parent) Then
+                If obj.Key > whatcount And obj.Value.Parent <> 0 And monsterstuff.Objects.ContainsKey(obj.Value.Parent) Then
                     obj.Value.ConnectTo(monsterstuff.Objects(obj.Value.Parent))
                     obj.Value.restoreBase()
                 End If
             Next
 
             For Each part As KeyValuePair(Of Integer, Emit) In Effectparticles.Particles
+                If part.Key <= whatparticles Then Continue For
                 If monsterstuff.Objects.ContainsKey(part.Value.Parent) Then
                     part.Value.ConnectTo(monsterstuff.Objects(part.Value.Parent))
                 End If
