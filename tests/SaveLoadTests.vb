@@ -1,0 +1,142 @@
+<Collection("Maker")>
+Public Class SaveLoadTests
+    ''' <summary>Runs a step that may open message boxes or file dialogs; each is answered with
+    ''' the given result instead of waiting for a click. Returns how many were shown.</summary>
+    Friend Shared Function Answer(ByVal result As DialogResult, ByVal action As Action) As Integer
+        Dim shown As Integer
+        Using t As New System.Threading.Timer(Sub(o) MakerApp.Form.BeginInvoke(New Action(
+            Sub()
+                For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(d) d.Modal).ToList()
+                    shown += 1 : f.DialogResult = result
+                Next
+            End Sub)), Nothing, 500, 500)
+            action()
+        End Using
+        Return shown
+    End Function
+
+    ''' <summary>Opens a saved creation as ToolStripButton4 does once its dialog is confirmed.</summary>
+    Friend Shared Sub Open(ByVal file As String)
+        ClearMonster() : ClearHistory()
+        Assert.Equal(0, Answer(DialogResult.OK, Sub() PNGLoader(file)))
+    End Sub
+
+    ''' <summary>Body, an arm attached to it, and a head on the ground moved, turned and with a
+    ''' bone scaled; the body textured and coloured; an emitter on the arm.</summary>
+    Friend Shared Function BuildMonster() As things()
+        Dim body As things = PartTests.DropPart("Body.tva", 0.5, 0.5)
+        Dim arm As things = PartTests.DropPart("Arm.tva", 0.5, 0.5)
+        Dim head As things = PartTests.DropPart("Head.tva", 0.4, 0.6)
+        selectobject(head.index)
+        controlmovement("x", 10)
+        ControlRotation("csy", 15)
+        selectbone(1)
+        ControlScale("all", 0.5)
+        selectobject(0)
+        body.Texture = TextureFactory.LoadTexture(AppPath & "\DDS\N9\Stone.dds", "N9\Stone.dds")
+        Dim m As Integer = MFact.CreateLightMaterial(0.5, 0.25, 1)
+        MFact.SetEmissive(m, 0.1, 0.2, 0.3, 1)
+        body.myMaterial = m
+        MakerApp.Form.ListBox6.SelectedItem = "spark.dds"
+        Dim spark As New Emit ' as Button27 does
+        spark.ConnectTo(arm)
+        spark.Position = New TV_3DVECTOR(0, 5, 0)
+        Return {body, arm, head}
+    End Function
+
+    Private Shared Function Temp(ByVal name As String) As String
+        Return Path.Combine(Path.GetTempPath(), name)
+    End Function
+
+    <Fact>
+    Public Sub SavedMonsterLoadsBackTheSame()
+        MakerApp.Run(Sub()
+                         MakerApp.Fresh()
+                         Dim parts() As things = BuildMonster()
+                         MakerApp.Form.TextBox1.Text = "Gob" : MakerApp.Form.TextBox2.Text = "Ann"
+                         Anis(1) = "0:1:no sound"
+                         Setscale(1.5)
+                         Dim where = parts.Select(Function(p) p.A.GetPosition).ToList()
+                         Dim spark As TV_3DVECTOR = Particles.Values.Last.emesh.GetPosition
+                         Dim saved() As String = SaveString().Split("~"c)
+                         Dim file As String = Temp("h4-monster.png")
+                         SaveObject(file)
+                         MakerApp.Form.TextBox1.Text = "" : MakerApp.Form.TextBox2.Text = "" : Setscale(1)
+
+                         Open(file)
+                         Assert.All(Objects.Values, Sub(p) Assert.Equal(New TV_3DVECTOR(1, 1, 1), p.A.GetScale))
+                         Assert.Equal(saved.Take(4), SaveString().Split("~"c).Take(4))
+                         Assert.Equal(where, Objects.Values.Select(Function(p) p.A.GetPosition))
+                         Assert.Same(Objects(1), Objects(2).MyParent)
+                         Assert.Equal(1.5, Objects(3).bonescale(1).y, 3)
+                         Assert.Equal(2, Particles(1).Parent)
+                         Assert.Equal(spark, Particles(1).emesh.GetPosition)
+                         Assert.Equal("Ann", MakerApp.Form.TextBox2.Text)
+                         Assert.Equal("0:1:no sound", Anis(1).Trim)
+                         Assert.Equal(6, MakerApp.Form.ScaleBar.Value)
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub BlockKeepsItsScaleAndItemItsMountSlot()
+        MakerApp.Run(Sub()
+                         MakerApp.Fresh()
+                         PartTests.DropPart("Body.tva", 0.5, 0.5)
+                         Dim file As String = Temp("h4-stuff.png")
+                         Loader.FileType = "Block" : Setscale(2)
+                         SaveObject(file)
+                         Setscale(1)
+                         Open(file)
+                         Assert.Equal(8, MakerApp.Form.ScaleBar.Value)
+                         Dim slots() As RadioButton = {MakerApp.Form.RadioButton1, MakerApp.Form.RadioButton2, MakerApp.Form.RadioButton3}
+                         For slot As Integer = 0 To 2
+                             Loader.FileType = "Item"
+                             slots(slot).Checked = True
+                             SaveObject(file)
+                             slots((slot + 1) Mod 3).Checked = True
+                             Open(file)
+                             Assert.True(slots(slot).Checked)
+                         Next
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ImportAddsItsPartsUnderNewKeysAndLeavesThoseThereInPlace()
+        MakerApp.Run(Sub()
+                         MakerApp.Fresh()
+                         BuildMonster()
+                         Dim file As String = Temp("h4-import.png")
+                         SaveObject(file)
+                         MakerApp.Fresh()
+                         PartTests.DropPart("Head.tva", 0.5, 0.5)
+                         Dim arm As things = PartTests.DropPart("Arm.tva", 0.5, 0.5)
+                         Dim spark As New Emit
+                         spark.ConnectTo(arm)
+                         selectparticle(spark.Index)
+                         controlmovement("x", 10)
+                         Dim armAt As TV_3DVECTOR = arm.A.GetPosition, sparkAt As TV_3DVECTOR = spark.emesh.GetPosition
+                         Loader.Import(file)
+                         Assert.Equal({1, 2, 3, 4, 5}, Objects.Keys)
+                         Assert.Equal(armAt, arm.A.GetPosition)
+                         Assert.Equal(sparkAt, spark.emesh.GetPosition)
+                         Assert.Same(Objects(3), Objects(4).MyParent)
+                         Assert.Equal("N9\Stone.dds", TextureFactory.GetTextureInfo(Objects(3).Texture).Name)
+                         Assert.Equal(4, Particles(2).Parent)
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NewClearsTheCreation()
+        MakerApp.Run(Sub()
+                         MakerApp.Fresh()
+                         BuildMonster()
+                         Anis(1) = "0:1:no sound" : setlock(True)
+                         Assert.Equal(1, Answer(DialogResult.OK, Sub() MakerApp.Form.ToolStripButton2.PerformClick()))
+                         Assert.Empty(Objects)
+                         Assert.Empty(Particles)
+                         Assert.All(Anis, Sub(a) Assert.Equal("none", a))
+                         Assert.False(islocked)
+                         Assert.Equal(1, PartTests.DropPart("Head.tva", 0.5, 0.5).index)
+                     End Sub)
+    End Sub
+End Class
