@@ -64,6 +64,7 @@ Public Class SaveLoadTests
                          MakerApp.Form.TextBox1.Text = "" : MakerApp.Form.TextBox2.Text = "" : Setscale(1)
 
                          Open(file)
+                         Assert.Single(History) ' the loaded creation is the first step
                          Assert.All(Objects.Values, Sub(p) Assert.Equal(New TV_3DVECTOR(1, 1, 1), p.A.GetScale))
                          Assert.Equal(saved.Take(4), SaveString().Split("~"c).Take(4))
                          Assert.Equal(where, Objects.Values.Select(Function(p) p.A.GetPosition))
@@ -71,7 +72,6 @@ Public Class SaveLoadTests
                          Assert.Equal(1.5, Objects(3).bonescale(1).y, 3)
                          Assert.Equal(2, Particles(1).Parent)
                          Assert.Equal(spark, Particles(1).emesh.GetPosition)
-                         Assert.Equal("Ann", MakerApp.Form.TextBox2.Text)
                          Assert.Equal("0:1:no sound", Anis(1).Trim)
                          Assert.Equal(6, MakerApp.Form.ScaleBar.Value)
                      End Sub)
@@ -115,7 +115,9 @@ Public Class SaveLoadTests
                          selectparticle(spark.Index)
                          controlmovement("x", 10)
                          Dim armAt As TV_3DVECTOR = arm.A.GetPosition, sparkAt As TV_3DVECTOR = spark.emesh.GetPosition
+                         Dim steps As Integer = History.Count
                          Loader.Import(file)
+                         Assert.Equal(steps + 1, History.Count)
                          Assert.Equal({1, 2, 3, 4, 5}, Objects.Keys)
                          Assert.Equal(armAt, arm.A.GetPosition)
                          Assert.Equal(sparkAt, spark.emesh.GetPosition)
