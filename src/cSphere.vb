@@ -109,9 +109,8 @@ Public Class csphere
                         connectid = objectID
                         conboneid = 0
                     Else
-                        ' The bone matrix is copied in before attaching so the cube starts at the
-                        ' bone's pose.
-                        cube.SetMatrix(monsterstuff.Objects(objectID).A.GetBoneMatrix(BoneID))
+                        ' The matrix is reset before attaching so the cube sits on the bone's pose.
+                        cube.SetMatrix(TVcore.mreset)
                         cube.AttachTo(MTV3D65.CONST_TV_NODETYPE.TV_NODETYPE_ACTOR, monsterstuff.Objects(objectID).A.GetIndex, BoneID, False)
 
                         Dim ff As MTV3D65.TV_3DVECTOR = monsterstuff.Objects(objectID).A.GetBonePosition(BoneID)
@@ -130,7 +129,7 @@ Public Class csphere
                         MakerDisplay.TextBox8.Text = ff.y
                         MakerDisplay.TextBox6.Text = ff.z
 
-                        sphere.SetMatrix(monsterstuff.Objects(objectID).A.GetBoneMatrix(BoneID))
+                        sphere.SetMatrix(TVcore.mreset)
                         sphere.AttachTo(MTV3D65.CONST_TV_NODETYPE.TV_NODETYPE_ACTOR, monsterstuff.Objects(objectID).A.GetIndex, BoneID, False)
                         connectid = objectID
                         conboneid = BoneID

@@ -67,6 +67,7 @@ Public Class PickTests
                          Assert.True(MakerApp.Aim("br:" & body.index & ":1"))
                          Click()
                          Assert.Equal(1, msphere.conboneid)
+                         Assert.Equal(body.A.GetBonePosition(1).y, msphere.x.GetAbsolutePosition.y, 2)
                      End Sub)
     End Sub
 
