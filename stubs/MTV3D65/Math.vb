@@ -41,7 +41,6 @@ Namespace MTV3D65
 
     Public Structure TV_TEXTURE
         Public Name As String
-        Public Filename As String
     End Structure
 
     Public Enum CONST_TV_ANGLE
