@@ -118,27 +118,47 @@ Public Class PickTests
                      End Sub)
     End Sub
 
+    ''' <summary>Holds the button on the part for 51 frames, then slides what was picked up to
+    ''' (x, y) and releases there; returns the part that slid.</summary>
+    Private Shared Function HoldAndSlide(ByVal part As things, ByVal x As Single, ByVal y As Single) As things
+        selectobject(0)
+        Assert.True(MakerApp.Aim(part.A.GetName))
+        Input.button1 = True
+        For i As Integer = 0 To 50
+            ClickonMonsterSphereCheck()
+        Next
+        Input.button1 = False
+        Assert.True(MakerApp.Form.OtherPartPlaceTimer.Enabled)
+        MakerApp.Form.OtherPartPlaceTimer.Stop()
+        MakerApp.PointAt(x, y)
+        Input.globalclickup = True
+        monsterpartslide()
+        Input.globalclickup = False
+        MakerApp.Form.Timer1.Stop()
+        Return Objects(selectedobject)
+    End Function
+
     <Fact>
     Public Sub HoldingAPartPicksItUpToSlideOntoAnotherAndCtrlSlidesACopy()
+        Dim body, head As things
         MakerApp.Run(Sub()
                          MakerApp.Fresh()
-                         Dim body As things = PartTests.DropPart("Body.tva", 0.5, 0.5)
-                         Dim head As things = PartTests.DropPart("Head.tva", 0.25, 0.8)
-                         selectobject(0)
-                         Assert.True(MakerApp.Aim(head.A.GetName))
-                         Input.button1 = True
-                         For i As Integer = 0 To 50
-                             ClickonMonsterSphereCheck()
-                         Next
-                         Input.button1 = False
-                         Assert.True(MakerApp.Form.OtherPartPlaceTimer.Enabled)
-                         MakerApp.Form.OtherPartPlaceTimer.Stop()
-                         MakerApp.PointAt(0.5, 0.5)
-                         Input.globalclickup = True
-                         monsterpartslide()
-                         Input.globalclickup = False
-                         MakerApp.Form.Timer1.Stop()
+                         body = PartTests.DropPart("Body.tva", 0.5, 0.5)
+                         head = PartTests.DropPart("Head.tva", 0.25, 0.8)
+                         Assert.Same(head, HoldAndSlide(head, 0.5, 0.5))
                          Assert.Equal(body.index, head.Parent)
                      End Sub)
+        MakerApp.Key("keydown", "ctrl")
+        Try
+            MakerApp.Run(Sub()
+                             Dim copy As things = HoldAndSlide(head, 0.8, 0.8)
+                             Assert.NotSame(head, copy)
+                             Assert.Equal("Head.tva", copy.filename)
+                             Assert.Equal(0, copy.Parent)
+                             Assert.Equal(body.index, head.Parent)
+                         End Sub)
+        Finally
+            MakerApp.Key("keyup", "ctrl")
+        End Try
     End Sub
 End Class
