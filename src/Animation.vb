@@ -549,7 +549,7 @@ skip:
             End If
             ' The sound plays when a frame is entered, including the wrap from 5 to 0. Frame 0's
             ' sound is therefore not played at the start of playback.
-            If Frames(PlaybackFrame).soundtomake <> "no sound" Then
+            If Frames(PlaybackFrame).soundtomake <> "no sound" And Frames(PlaybackFrame).soundtomake <> "" Then
                 setsoundfile(Frames(PlaybackFrame).soundtomake)
                 PlaySound()
             End If
@@ -974,6 +974,7 @@ skip:
             NewFrames(twn) = xx
         Next
         Frames = NewFrames
+        getFrame(CurrentFrame)
         MsgBox("smoothed")
     End Sub
     ''' <summary>
@@ -1059,6 +1060,7 @@ skip:
         xx.Speed = Frames(twn).Speed
         xx.soundtomake = Frames(twn).soundtomake
         Frames(twn) = xx
+        getFrame(twn)
     End Sub
     ''' <summary>
     ''' Restores only rotation and position, not scale, then stores the result in the current frame.

@@ -56,13 +56,16 @@ Module Egads
         If dohistory = True Then
             dohistory = False
             hist += 1
-            ' Writing at hist + 1 overwrites a stale redo entry at that key. Redo keys above it
-            ' are left in place.
+            ' Writing at hist + 1 overwrites a stale redo entry at that key, and the redo keys
+            ' above it are dropped, since a new change ends what could be redone.
             If History.ContainsKey(hist) Then
                 History(hist) = SaveString()
             Else
                 History.Add(hist, SaveString())
             End If
+            While History.Keys(History.Count - 1) > hist
+                History.RemoveAt(History.Count - 1)
+            End While
             ' Trimming starts once the list passes 20 entries, and it removes the key just above
             ' the previous histmin.
             If History.Count > 20 Then
@@ -155,7 +158,7 @@ Module Egads
             Case "Monster"
                 LoadObject(stringbreak(3))
                 storeAnimations(stringbreak(4))
-                MonsterScale = stringbreak(6)
+                MonsterScale = stringbreak(6).Trim()
                 If Val(MonsterScale) = vbNullString Then
                     MonsterScale = 1
                 End If

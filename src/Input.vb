@@ -402,6 +402,8 @@ Module Input
 
                         ' Releasing over nothing restores the matrix saved before the slide began.
                         Objects(selectedobject).A.SetMatrix(lastspotbeforeslide)
+                        Objects(selectedobject).Quaternion = Objects(selectedobject).A.GetQuaternion
+                        Objects(selectedobject).Position = Objects(selectedobject).A.GetPosition
 
                         Objects(selectedobject).A.Update()
                     End If

@@ -679,6 +679,7 @@ Partial Public Class MakerDisplay
             Anis(2) = "none"
         End If
         checkanimationdata()
+        dohistory = True : MakeChange()
     End Sub
 
     Private Sub Button34_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button34.Click

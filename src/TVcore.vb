@@ -135,6 +135,7 @@ Module TVcore
         avamesh.SetTextureClamping(True)
         avamesh.Enable(False)
         avamesh.SetBlendingMode(CONST_TV_BLENDINGMODE.TV_BLEND_ALPHA)
+        Setscale(MakerDisplay.ScaleBar.Value / 4)
 
         UpdateConfigSettings()
 

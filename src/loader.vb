@@ -118,10 +118,10 @@ Module Loader
             End Select
 
             ' Hats never set MonsterScale, so here it still holds what the previous load left. If
-            ' that reads as 0, the model gets scale 1 while the label shows the raw text.
+            ' that reads as 0, the model gets scale 1.
             Dim theScale As Single = Val(MonsterScale)
             If theScale = 0 Then theScale = 1
-            MakerDisplay.LabelScale.Text = "Scale: " & MonsterScale
+            MakerDisplay.LabelScale.Text = "Scale: " & theScale
             ' The bar works in quarter steps, so a scale of 1.5 puts it at 6.
             MakerDisplay.ScaleBar.Value = theScale * 4
             Setscale(theScale)
@@ -586,8 +586,14 @@ Module Loader
     End Sub
     Public Sub storeAnimations(ByVal animation As String)
 
-        ' An empty animation field still yields one empty entry in Anis.
+        ' Each slot is saved as its text, a line break, "!" and a line break, after the line break
+        ' that ends the "~" line. So every piece carries one line break on each side, and the text
+        ' after the last "!" is no slot.
         Anis = animation.Split("!"c)
+        ReDim Preserve Anis(Anis.Length - 2)
+        For i As Integer = 0 To Anis.Length - 1
+            Anis(i) = Anis(i).Substring(2, Anis(i).Length - 4)
+        Next
         Global.Maker.Animation.checkanimationdata()
 
     End Sub

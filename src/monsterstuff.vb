@@ -12,6 +12,7 @@ Public Module monsterstuff
     Public BigM As Monster
     Public partmoving As Boolean
     Public Sub ClearMonster()
+        selectobject(0)
         ' Only ids 1 to wobjectcount are destroyed. Other entries are removed by Clear without
         ' destroy.
         SyncLock Objects

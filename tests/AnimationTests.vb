@@ -41,6 +41,9 @@ Public Class AnimationTests
                          f.Button61.PerformClick()
                          Assert.Equal(up / 4, Frames(3).OinFrame(body.index).Position.y, 3)
                          Assert.Equal(1, Frames(3).OinFrame(body.index).Scale.y)
+                         Assert.Equal(up / 4, body.Position.y, 3)
+                         ClickView(0.02, 0.02)
+                         Assert.Equal(up / 4, Frames(3).OinFrame(body.index).Position.y, 3)
                          f.Button19.PerformClick()
                          Assert.Equal(0, Frames(3).OinFrame(body.index).Position.y)
 
@@ -72,6 +75,9 @@ Public Class AnimationTests
                          Assert.Equal(Drawing.Color.DarkGreen, f.PictureBox6.BackColor)
                          f.Button7.PerformClick()
                          Assert.Equal(up, Frames(2).OinFrame(body.index).Position.y)
+                         Slide(f.TrackBar3, 2)
+                         Assert.Equal(1, SaveLoadTests.Answer(DialogResult.OK, Sub() f.Button18.PerformClick()))
+                         Assert.Equal(up / 2, body.Position.y, 3)
                          f.Button17.PerformClick()
                          Assert.False(f.Panel1.Visible)
                          Assert.Equal(0, body.Position.y)
@@ -93,7 +99,7 @@ Public Class AnimationTests
                          f.Button6.PerformClick()
                          For i = 5 To 0 Step -1
                              Slide(f.TrackBar3, i)
-                             f.ComboBox3.SelectedItem = If(i = 2, "blip.wav", "no sound")
+                             f.ComboBox3.SelectedItem = If(i = 2, "blip.wav", If(i = 4, Nothing, "no sound"))
                          Next
                          ' A loaded, unplayed buffer: a "no sound" frame that played anything would show.
                          setsoundfile("blip.wav")

@@ -8,6 +8,7 @@ Imports System.Threading
 Public Class MakerApp
     Implements IDisposable
     Public Shared Form As MakerDisplay
+    Public Shared StartScale As String
 
     Public Sub New()
         If Form IsNot Nothing Then Return
@@ -22,6 +23,7 @@ Public Class MakerApp
         ui.Start()
         ready.WaitOne()
         Run(Sub() Form.stopothertimers())
+        StartScale = Loader.MonsterScale
     End Sub
 
     Public Shared Sub Run(ByVal action As Action)

@@ -36,7 +36,7 @@ End Class
 
 <Collection("Maker")>
 Public Class PickTests
-    Private Shared Sub Click()
+    Friend Shared Sub Click()
         Input.globalclickup = True
         ClickonMonsterSphereCheck()
         Input.globalclickup = False
@@ -118,9 +118,9 @@ Public Class PickTests
                      End Sub)
     End Sub
 
-    ''' <summary>Holds the button on the part for 51 frames, then slides what was picked up to
-    ''' (x, y) and releases there; returns the part that slid.</summary>
-    Private Shared Function HoldAndSlide(ByVal part As things, ByVal x As Single, ByVal y As Single) As things
+    ''' <summary>Holds the button on the part for 51 frames, then slides what was picked up over
+    ''' (overX, overY) when given, to (x, y), and releases there; returns the part that slid.</summary>
+    Private Shared Function HoldAndSlide(ByVal part As things, ByVal x As Single, ByVal y As Single, Optional ByVal overX As Single = -1, Optional ByVal overY As Single = -1) As things
         selectobject(0)
         Assert.True(MakerApp.Aim(part.A.GetName))
         Input.button1 = True
@@ -130,6 +130,10 @@ Public Class PickTests
         Input.button1 = False
         Assert.True(MakerApp.Form.OtherPartPlaceTimer.Enabled)
         MakerApp.Form.OtherPartPlaceTimer.Stop()
+        If overX >= 0 Then
+            MakerApp.PointAt(overX, overY)
+            monsterpartslide()
+        End If
         MakerApp.PointAt(x, y)
         Input.globalclickup = True
         monsterpartslide()
@@ -160,5 +164,26 @@ Public Class PickTests
         Finally
             MakerApp.Key("keyup", "ctrl")
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub APartReleasedOverNothingIsPutBackWhereItStood()
+        MakerApp.Run(Sub()
+                         MakerApp.Fresh()
+                         PartTests.DropPart("Body.tva", 0.5, 0.5)
+                         Dim head As things = PartTests.DropPart("Head.tva", 0.5, 0.5)
+                         selectobject(head.index)
+                         ControlRotation("csy", 30)
+                         Dim stood As TV_3DVECTOR = head.A.GetPosition, turned As TV_3DQUATERNION = head.A.GetQuaternion
+                         MakerApp.Form.CheckBox9.Checked = False ' Show Ground off: nothing lies beyond the parts
+                         HoldAndSlide(head, 0.02, 0.02, 0.5, 0.5)
+                         MakerApp.Form.CheckBox9.Checked = True
+                         Assert.Equal(0, head.Parent)
+                         Dim r = Function(v As Single()) v.Select(Function(c) Math.Round(c, 3))
+                         Assert.Equal(r({stood.x, stood.y, stood.z}), r({head.Position.x, head.Position.y, head.Position.z}))
+                         Assert.Equal(r({turned.x, turned.y, turned.z, turned.w}), r({head.Quaternion.x, head.Quaternion.y, head.Quaternion.z, head.Quaternion.w}))
+                         controlmovement("y", 10)
+                         Assert.Equal(10, TVcore.tvMath.GetDistanceVec3D(stood, head.A.GetPosition), 2)
+                     End Sub)
     End Sub
 End Class

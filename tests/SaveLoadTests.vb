@@ -44,6 +44,12 @@ Public Class SaveLoadTests
         Return {body, arm, head}
     End Function
 
+    ''' <summary>Moves the scale bar as a person does: its value, then its Scroll event.</summary>
+    Private Shared Sub MoveScaleBar(ByVal value As Integer)
+        MakerApp.Form.ScaleBar.Value = value
+        GetType(ScrollBar).GetMethod("OnScroll", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(MakerApp.Form.ScaleBar, {New ScrollEventArgs(ScrollEventType.ThumbPosition, value)})
+    End Sub
+
     Private Shared Function Temp(ByVal name As String) As String
         Return Path.Combine(Path.GetTempPath(), name)
     End Function
@@ -54,11 +60,11 @@ Public Class SaveLoadTests
                          MakerApp.Fresh()
                          Dim parts() As things = BuildMonster()
                          MakerApp.Form.TextBox1.Text = "Gob" : MakerApp.Form.TextBox2.Text = "Ann"
-                         Anis(1) = "0:1:no sound"
-                         Setscale(1.5)
+                         Anis(1) = "0:1:no sound" & vbCrLf : Anis(3) = "0:1:blip.wav" & vbCrLf
+                         MoveScaleBar(10)
                          Dim where = parts.Select(Function(p) p.A.GetPosition).ToList()
                          Dim spark As TV_3DVECTOR = Particles.Values.Last.emesh.GetPosition
-                         Dim saved() As String = SaveString().Split("~"c)
+                         Dim saved As String = SaveString()
                          Dim file As String = Temp("h4-monster.png")
                          SaveObject(file)
                          MakerApp.Form.TextBox1.Text = "" : MakerApp.Form.TextBox2.Text = "" : Setscale(1)
@@ -66,14 +72,21 @@ Public Class SaveLoadTests
                          Open(file)
                          Assert.Single(History) ' the loaded creation is the first step
                          Assert.All(Objects.Values, Sub(p) Assert.Equal(New TV_3DVECTOR(1, 1, 1), p.A.GetScale))
-                         Assert.Equal(saved.Take(4), SaveString().Split("~"c).Take(4))
+                         Assert.Equal(saved, SaveString())
                          Assert.Equal(where, Objects.Values.Select(Function(p) p.A.GetPosition))
                          Assert.Same(Objects(1), Objects(2).MyParent)
                          Assert.Equal(1.5, Objects(3).bonescale(1).y, 3)
                          Assert.Equal(2, Particles(1).Parent)
                          Assert.Equal(spark, Particles(1).emesh.GetPosition)
-                         Assert.Equal("0:1:no sound", Anis(1).Trim)
-                         Assert.Equal(6, MakerApp.Form.ScaleBar.Value)
+                         Assert.Equal({"none", "0:1:no sound" & vbCrLf, "none", "0:1:blip.wav" & vbCrLf, "none", "none"}, Anis)
+                         Assert.Equal(10, MakerApp.Form.ScaleBar.Value)
+                         Assert.Equal("Scale: 2.5", MakerApp.Form.LabelScale.Text)
+
+                         dohistory = True : MakeChange()
+                         Undo() : Redo()
+                         Assert.Equal(saved, SaveString())
+                         Assert.Equal(1, Answer(DialogResult.Cancel, Sub() MakerApp.Form.Export.PerformClick()))
+                         Assert.Equal(saved, SaveString())
                      End Sub)
     End Sub
 
@@ -83,11 +96,13 @@ Public Class SaveLoadTests
                          MakerApp.Fresh()
                          PartTests.DropPart("Body.tva", 0.5, 0.5)
                          Dim file As String = Temp("h4-stuff.png")
-                         Loader.FileType = "Block" : Setscale(2)
+                         Loader.FileType = "Block" : MoveScaleBar(6)
+                         Dim saved As String = SaveString()
                          SaveObject(file)
                          Setscale(1)
                          Open(file)
-                         Assert.Equal(8, MakerApp.Form.ScaleBar.Value)
+                         Assert.Equal(saved, SaveString())
+                         Assert.Equal(6, MakerApp.Form.ScaleBar.Value)
                          Dim slots() As RadioButton = {MakerApp.Form.RadioButton1, MakerApp.Form.RadioButton2, MakerApp.Form.RadioButton3}
                          For slot As Integer = 0 To 2
                              Loader.FileType = "Item"
@@ -132,13 +147,20 @@ Public Class SaveLoadTests
         MakerApp.Run(Sub()
                          MakerApp.Fresh()
                          BuildMonster()
+                         selectobject(1)
                          Anis(1) = "0:1:no sound" : setlock(True)
                          Assert.Equal(1, Answer(DialogResult.OK, Sub() MakerApp.Form.ToolStripButton2.PerformClick()))
                          Assert.Empty(Objects)
                          Assert.Empty(Particles)
                          Assert.All(Anis, Sub(a) Assert.Equal("none", a))
                          Assert.False(islocked)
-                         Assert.Equal(1, PartTests.DropPart("Head.tva", 0.5, 0.5).index)
+                         Dim head As things = PartTests.DropPart("Head.tva", 0.3, 0.7)
+                         Assert.Equal(1, head.index)
+                         MakerApp.PointAt(0.3, 0.7) : PickTests.Click()
+                         Assert.Equal(head.index, msphere.connectid)
+                         Dim y As Single = head.A.GetPosition.y
+                         controlmovement("y", 10)
+                         Assert.Equal(y + 10, head.A.GetPosition.y, 2)
                      End Sub)
     End Sub
 End Class
