@@ -402,8 +402,9 @@ Module Input
 
                         ' Releasing over nothing restores the matrix saved before the slide began.
                         Objects(selectedobject).A.SetMatrix(lastspotbeforeslide)
+                        Dim stood As TV_3DVECTOR = Objects(selectedobject).A.GetPosition
                         Objects(selectedobject).Quaternion = Objects(selectedobject).A.GetQuaternion
-                        Objects(selectedobject).Position = Objects(selectedobject).A.GetPosition
+                        Objects(selectedobject).Position = stood
 
                         Objects(selectedobject).A.Update()
                     End If

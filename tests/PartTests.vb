@@ -176,7 +176,7 @@ Public Class PickTests
                          ControlRotation("csy", 30)
                          Dim stood As TV_3DVECTOR = head.A.GetPosition, turned As TV_3DQUATERNION = head.A.GetQuaternion
                          MakerApp.Form.CheckBox9.Checked = False ' Show Ground off: nothing lies beyond the parts
-                         HoldAndSlide(head, 0.02, 0.02, 0.5, 0.5)
+                         HoldAndSlide(head, 0.02, 0.02, 0.5, 0.48)
                          MakerApp.Form.CheckBox9.Checked = True
                          Assert.Equal(0, head.Parent)
                          Dim r = Function(v As Single()) v.Select(Function(c) Math.Round(c, 3))
