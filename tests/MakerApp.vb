@@ -36,7 +36,6 @@ Public Class MakerApp
     ''' </summary>
     Public Shared Sub Fresh()
         Form.stopothertimers()
-        selectobject(0)
         ClearMonster()
         ClearHistory()
         Loader.FileType = "Monster"
