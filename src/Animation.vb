@@ -393,7 +393,7 @@ blah:
         For Each deahe In Frames(num).PinFrame
             Effectparticles.Particles(deahe.Key).Quaternion = deahe.Value.Quaternion
             Effectparticles.Particles(deahe.Key).Position = deahe.Value.Position
-            Effectparticles.Particles(deahe.Key).emesh.SetScale(deahe.Value.Scale.x * 0.5, deahe.Value.Scale.y * 0.5, deahe.Value.Scale.z * 0.5)
+            Effectparticles.Particles(deahe.Key).emesh.SetScale(deahe.Value.Scale.x, deahe.Value.Scale.y, deahe.Value.Scale.z)
             Effectparticles.Particles(deahe.Key).SetBase()
         Next
 
@@ -964,6 +964,7 @@ skip:
                 tvMath.TVVec3Lerp(pp3, pp1, pp2, 0.5)
                 tvMath.TVVec3Lerp(p1, pp, pp3, 0.5)
                 tempframe.Position = p1
+                tempframe.Scale = Frames(twn).PinFrame(mmm.Key).Scale
                 xx.PinFrame.Add(mmm.Key, tempframe)
             Next
 
@@ -1053,6 +1054,7 @@ skip:
             tvMath.TVVec3Lerp(pp3, pp1, pp2, 0.5)
             tvMath.TVVec3Lerp(p1, pp, pp3, 0.5)
             tempframe.Position = p1
+            tempframe.Scale = Frames(twn).PinFrame(mmm.Key).Scale
             xx.PinFrame.Add(mmm.Key, tempframe)
         Next
 

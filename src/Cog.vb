@@ -35,8 +35,14 @@ Public Class Cog
         Connected = True
         Parent = pcog
         pcog.Children.Add(Me)
-        '' position relative to parent
-        Position = TVcore.tvMath.VSubtract(GlobalPosition, pcog.GlobalPosition)
+        '' position relative to parent, turned back by the parent's rotation
+        Dim offset As TV_3DVECTOR = TVcore.tvMath.VSubtract(GlobalPosition, pcog.GlobalPosition)
+        Dim unturn As TV_3DQUATERNION
+        TVcore.tvMath.TVQuaternionInverse(unturn, pcog.GlobalQuaternion)
+        Helper.SetQuaternion(unturn)
+        Helper.SetPosition(0, 0, 0)
+        Helper.MoveRelative(offset.z, offset.y, offset.x)
+        Position = Helper.GetPosition
 
     End Sub
 
@@ -116,7 +122,7 @@ Public Class Cog
         Dim tpos As TV_3DVECTOR = Position
         Helper.SetPosition(tpos.x, tpos.y, tpos.z)
         Helper.SetQuaternion(Quaternion)
-        Helper.MoveRelative(v.x, v.y, v.z)
+        Helper.MoveRelative(v.z, v.y, v.x)
 
         Position = Helper.GetPosition
 

@@ -248,7 +248,8 @@ Module Effectparticles
                 End SyncLock
             End If
         Catch ex As Exception
-            MsgBox("Epic FAIL")
+            endParticleSlide()
+            MsgBox("Epic FAIL: " & ex.Message)
         End Try
     End Sub
     Public Sub NewParticle()

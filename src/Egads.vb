@@ -20,9 +20,11 @@ Module Egads
     ''' </summary>
     Public Sub StartWalkaround()
         groundobject.SetScale(10, 10, 10)
-        walkmesh = Scene.CreateMeshBuilder()
-        walkmesh.CreateBox(1, 1, 1)
-        walkmesh.Enable(False)
+        If walkmesh Is Nothing Then
+            walkmesh = Scene.CreateMeshBuilder()
+            walkmesh.CreateBox(1, 1, 1)
+            walkmesh.Enable(False)
+        End If
 
         SyncLock Objects
             Dim pair As KeyValuePair(Of Integer, things)
@@ -66,11 +68,11 @@ Module Egads
             While History.Keys(History.Count - 1) > hist
                 History.RemoveAt(History.Count - 1)
             End While
-            ' Trimming starts once the list passes 20 entries, and it removes the key just above
-            ' the previous histmin.
+            ' Trimming starts once the list passes 20 entries, and it removes the oldest key,
+            ' histmin.
             If History.Count > 20 Then
-                histmin += 1
                 History.Remove(histmin)
+                histmin += 1
             End If
         End If
     End Sub

@@ -160,16 +160,16 @@ Module Input
                                 End If
                             End SyncLock
                         Else
-                            ' Hovering "z" highlights msphere.x and "x" highlights msphere.z. Only
-                            ' y, csy and the other pairings shown match directly.
+                            ' Hovering "csz" highlights msphere.csx and "csx" highlights msphere.csz.
+                            ' The arrows and csy match directly.
                             Select Case be
-                                Case "z"
+                                Case "x"
                                     msphere.x.SetMaterial(matxh)
                                     sethcursor()
                                 Case "y"
                                     msphere.y.SetMaterial(matyh)
                                     sethcursor()
-                                Case "x"
+                                Case "z"
                                     msphere.z.SetMaterial(matzh)
                                     sethcursor()
                                 Case "csz"

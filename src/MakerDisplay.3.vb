@@ -43,9 +43,8 @@ Partial Public Class MakerDisplay
             MaterialTextures.Items.Add(fil.Name)
         Next
         ' Selecting index 0 runs MaterialTextures_SelectedIndexChanged, which loads the first
-        ' texture onto the preview sphere. If the folder has no .dds files, the list is empty and
-        ' this assignment throws.
-        MaterialTextures.SelectedIndex = 0
+        ' texture onto the preview sphere. A folder with no .dds files leaves the list empty.
+        If MaterialTextures.Items.Count > 0 Then MaterialTextures.SelectedIndex = 0
     End Sub
 
     Private Sub MaterialTextures_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MaterialTextures.SelectedIndexChanged
@@ -128,21 +127,25 @@ Partial Public Class MakerDisplay
     End Sub
 
     Private Sub PictureBox7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox7.Click
+        ParticleColorDialog.Color = PictureBox7.BackColor
         ParticleColorDialog.ShowDialog()
         PictureBox7.BackColor = ParticleColorDialog.Color
     End Sub
 
     Private Sub PictureBox8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox8.Click
+        ParticleColorDialog.Color = PictureBox8.BackColor
         ParticleColorDialog.ShowDialog()
         PictureBox8.BackColor = ParticleColorDialog.Color
     End Sub
 
     Private Sub PictureBox9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox9.Click
+        ParticleColorDialog.Color = PictureBox9.BackColor
         ParticleColorDialog.ShowDialog()
         PictureBox9.BackColor = ParticleColorDialog.Color
     End Sub
 
     Private Sub PictureBox10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox10.Click
+        ParticleColorDialog.Color = PictureBox10.BackColor
         ParticleColorDialog.ShowDialog()
         PictureBox10.BackColor = ParticleColorDialog.Color
     End Sub
@@ -218,6 +221,7 @@ Partial Public Class MakerDisplay
                 myName = myStream
                 SaveObject(myName)
             Catch Ex As Exception
+                MsgBox(Ex.Message)
             Finally
             End Try
         End If
@@ -480,6 +484,7 @@ Partial Public Class MakerDisplay
                 File.WriteAllText(myName, da)
 
             Catch Ex As Exception
+                MsgBox(Ex.Message)
             Finally
             End Try
         End If

@@ -104,9 +104,10 @@ Partial Public Class MakerDisplay
                 Dim str As String
                 str = SaveFileDialog1.FileName
                 ExportMesh(str)
-            Catch Ex As Exception
-            Finally
                 MsgBox("Successful Export")
+            Catch Ex As Exception
+                MsgBox(Ex.Message)
+            Finally
             End Try
         End If
         ClearMonster()
@@ -128,10 +129,10 @@ Partial Public Class MakerDisplay
                 ' TakePicture runs before Engine.Screenshot writes the PNG. Keep that order.
                 TakePicture()
                 Engine.Screenshot(str, CONST_TV_IMAGEFORMAT.TV_IMAGE_PNG)
+                MsgBox("Successful Export")
             Catch Ex As Exception
                 MessageBox.Show("Cannot read file from disk. Original error: " & Ex.Message)
             Finally
-                MsgBox("Successful Export")
             End Try
         End If
     End Sub

@@ -93,6 +93,7 @@ Module Sound
     Sub Update()
 
         Dim stat As BufferStatus
+        If Soundset = False Then Exit Sub
 
         stat = l.Status
 

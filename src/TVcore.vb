@@ -433,16 +433,16 @@ Module TVcore
         Dim list2 As List(Of String) = New List(Of String)
 
         For Each smallfile In Files
-            list1.Add(smallfile.Name.Replace(".tva", ""))
+            list1.Add(System.IO.Path.GetFileNameWithoutExtension(smallfile.Name))
         Next
 
         For Each smallfile In Files2
-            If list1.Contains(smallfile.Name.Replace(".X", "")) = False Then
+            If list1.Contains(System.IO.Path.GetFileNameWithoutExtension(smallfile.Name)) = False Then
                 Dim someactor As TVActor
                 someactor = Scene.CreateActor
 
                 someactor.LoadXFile(My.Application.Info.DirectoryPath & "\TVA\conversion\" & smallfile.Name)
-                someactor.SaveTVA(My.Application.Info.DirectoryPath & "\TVA\conversion\" & smallfile.Name.Replace(".X", "") & ".tva")
+                someactor.SaveTVA(My.Application.Info.DirectoryPath & "\TVA\conversion\" & System.IO.Path.GetFileNameWithoutExtension(smallfile.Name) & ".tva")
                 ' Each temporary actor is destroyed after saving, so conversions leave no actors
                 ' in the scene.
                 someactor.Destroy()

@@ -37,11 +37,11 @@ Public Class csphere
         csx.RotateX(-90)
         csz.RotateZ(90)
 
-        z = TVcore.Scene.CreateMeshBuilder("x")
+        z = TVcore.Scene.CreateMeshBuilder("z")
         z.LoadTVM(TVcore.AppPath & "\data\dir.tvm")
         z.SetLightingMode(MTV3D65.CONST_TV_LIGHTINGMODE.TV_LIGHTING_MANAGED)
         y = z.Duplicate("y")
-        x = z.Duplicate("z")
+        x = z.Duplicate("x")
         y.RotateX(-90)
         x.RotateY(90)
         y.SetMaterial(TVcore.maty)
@@ -108,6 +108,7 @@ Public Class csphere
                         cube.AttachTo(MTV3D65.CONST_TV_NODETYPE.TV_NODETYPE_ACTOR, monsterstuff.Objects(objectID).A.GetIndex, 0, False, True)
                         connectid = objectID
                         conboneid = 0
+                        connectedparticle = 0
                     Else
                         ' The matrix is reset before attaching so the cube sits on the bone's pose.
                         cube.SetMatrix(TVcore.mreset)
@@ -228,22 +229,21 @@ Public Class csphere
         ' units gives scale 0.5 and 3200 gives 2. At zero distance the scale is 0.
         Dim tdist As Single = TVcore.tvMath.GetDistanceVec3D(sphere.GetWorldPosition(TVcore.globals.Vector3(0, 0, 0)), TVcore.Camera.GetPosition) / 1600
 
-        ' Both branches enable every mesh, so after update all six are enabled whatever Visable
-        ' holds; render still checks v.
+        ' Both branches enable the six meshes only while Visable holds; render checks v too.
         If conboneid <> 0 Then
-            x.Enable(True)
-            y.Enable(True)
-            z.Enable(True)
-            csx.Enable(True)
-            csy.Enable(True)
-            csz.Enable(True)
+            x.Enable(v)
+            y.Enable(v)
+            z.Enable(v)
+            csx.Enable(v)
+            csy.Enable(v)
+            csz.Enable(v)
         Else
-            x.Enable(True)
-            y.Enable(True)
-            z.Enable(True)
-            csx.Enable(True)
-            csy.Enable(True)
-            csz.Enable(True)
+            x.Enable(v)
+            y.Enable(v)
+            z.Enable(v)
+            csx.Enable(v)
+            csy.Enable(v)
+            csz.Enable(v)
 
         End If
 

@@ -18,7 +18,7 @@ Module config
         If IO.File.Exists(Loader.FileName) Then
 
             Dim cp1252 As System.Text.Encoding = System.Text.Encoding.GetEncoding("windows-1252")
-            Dim sr As StreamReader = New StreamReader(New FileStream(Loader.FileName, IO.FileMode.Open), cp1252)
+            Using sr As StreamReader = New StreamReader(New FileStream(Loader.FileName, IO.FileMode.Open), cp1252)
             Do While sr.Peek() >= 0
                 thisline = sr.ReadLine()
                 If thisline.Contains(":") Then
@@ -35,7 +35,7 @@ Module config
                     End If
                 End If
             Loop
-            sr.Close()
+            End Using
         Else
 
             ' A missing file is created at AppPath + configFile with the current values.

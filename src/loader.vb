@@ -80,7 +80,7 @@ Module Loader
                     LoadSound(Sfile)
 
                     ' So set the moster scale
-                    If filedata.Length > 5 Then
+                    If filedata.Length > 6 Then
                         MonsterScale = filedata(6)
                     End If
                     ' Val gives 0 for empty or non-numeric text, so such a scale falls back to

@@ -15,6 +15,7 @@ Module savenload
         MakerDisplay.Timer1.Start()
         MakerDisplay.TabControl1.SelectedTab = MakerDisplay.Parts
 
+        If SaveSurface IsNot Nothing Then SaveSurface.Destroy()
         SaveSurface = TVcore.Scene.CreateAlphaRenderSurface(32, 32)
         ' Other code that locks the same dictionary cannot change the parts while they are updated
         ' and drawn into the snapshot.
@@ -334,6 +335,7 @@ Module savenload
         MakerDisplay.TabControl1.SelectedTab = MakerDisplay.Parts
 
 
+        If SaveSurface IsNot Nothing Then SaveSurface.Destroy()
         SaveSurface = TVcore.Scene.CreateAlphaRenderSurface(32, 32)
         SyncLock monsterstuff.Objects
             TVcore.MonsterLoop()

@@ -69,13 +69,13 @@ Public Module stuff
                 slidescrx /= 50
                 Select Case action
                     Case "z"
-                        slidein = TVcore.globals.Vector3(slidescrx, 0, 0)
+                        slidein = TVcore.globals.Vector3(0, 0, slidescrx)
                         ScaleSelected(slidein)
                     Case "y"
                         slidein = TVcore.globals.Vector3(0, slidescrx, 0)
                         ScaleSelected(slidein)
                     Case "x"
-                        slidein = TVcore.globals.Vector3(0, 0, slidescrx)
+                        slidein = TVcore.globals.Vector3(slidescrx, 0, 0)
                         ScaleSelected(slidein)
                     Case "csx"
                         slidein = TVcore.globals.Vector3(slidescrx, slidescrx, slidescrx)
@@ -207,6 +207,7 @@ Public Module stuff
     ''' </summary>
     Public Sub ScaleSelected(ByVal p As TV_3DVECTOR)
         p = Input.ptrim(p, TVcore.globals.Vector3(ScaleSnap, ScaleSnap, ScaleSnap))
+        If islocked Then Return
 
         If msphere.conboneid = 0 Then
 

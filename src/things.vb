@@ -72,6 +72,7 @@ Public Class things
     ''' </summary>
     Public Sub MushMesh()
         mesh.Destroy()
+        mesh = Nothing
     End Sub
     ''' <summary>
     ''' Makes the current translation, rotation and scale of one bone its base pose.
@@ -266,11 +267,10 @@ Public Class things
     ''' culture, so the decimal separator can differ between machines.
     ''' </summary>
     Public Function savemat(ByVal m As Boolean) As String
-        ' matnum is overwritten here, and the myMaterial setter deletes whatever matnum holds on
-        ' its next assignment.
-        matnum = actor.GetMaterial
-        dif = TVcore.MFact.GetDiffuse(matnum)
-        emi = TVcore.MFact.GetEmissive(matnum)
+        ' Read into its own variable, since the myMaterial setter deletes whatever matnum holds.
+        Dim shown As Integer = actor.GetMaterial
+        dif = TVcore.MFact.GetDiffuse(shown)
+        emi = TVcore.MFact.GetEmissive(shown)
         Dim out As String
         If m = True Then
             out = cts(dif) + "/" + cts(emi)
@@ -353,7 +353,7 @@ Public Class things
     ''' </summary>
     Sub descalebones()
         Dim bcount As Integer = actor.GetBoneCount - 1
-        If bcount > 2 Then
+        If bcount >= 2 Then
             For X As Integer = 1 To bcount
                 Dim b As String = actor.GetBoneName(X)
                 If b.StartsWith("Bone") = True Then
@@ -367,7 +367,7 @@ Public Class things
     End Sub
     Sub rescalebones()
         Dim bcount As Integer = actor.GetBoneCount - 1
-        If bcount > 2 Then
+        If bcount >= 2 Then
             For X As Integer = 1 To bcount
                 Dim b As String = actor.GetBoneName(X)
                 If b.StartsWith("Bone") = True Then
@@ -503,7 +503,7 @@ Public Class things
         actor.Update()
         node.SetMatrix(actor.GetBoneMatrix(boneid, True))
         Dim lol As TV_3DVECTOR = node.GetPosition
-        node.MoveRelative(value.x, value.y, value.z)
+        node.MoveRelative(value.z, value.y, value.x)
         tru = node.GetPosition
         TVcore.tvMath.TVVec3Subtract(tru, tru, lol)
         TVcore.tvMath.TVVec3Add(tru, tru, basebonepos(boneid))

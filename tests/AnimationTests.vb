@@ -89,6 +89,30 @@ Public Class AnimationTests
     End Sub
 
     <Fact>
+    Public Sub AnEmittersScaleIsKeptByScrubbingAndSmoothing()
+        MakerApp.Run(Sub()
+                         MakerApp.Fresh()
+                         Dim f As MakerDisplay = MakerApp.Form
+                         Dim body As things = PartTests.DropPart("Body.tva", 0.5, 0.5)
+                         Dim spark As New Emit ' as Button27 does
+                         spark.ConnectTo(body)
+                         f.TabControl1.SelectedTab = f.TabPage1
+                         f.Button7.PerformClick()
+                         Dim size As Single = Frames(2).PinFrame(spark.Index).Scale.x
+                         Slide(f.TrackBar3, 2)
+                         ClickView(0.02, 0.02)
+                         Assert.Equal(size, Frames(2).PinFrame(spark.Index).Scale.x)
+                         f.Button61.PerformClick()
+                         Assert.Equal(size, Frames(2).PinFrame(spark.Index).Scale.x)
+                         Assert.Equal(1, SaveLoadTests.Answer(DialogResult.OK, Sub() f.Button18.PerformClick()))
+                         Assert.Equal(size, Frames(2).PinFrame(spark.Index).Scale.x)
+                         f.Button17.PerformClick()
+                         f.TabControl1.SelectedTab = f.Parts
+                         f.stopothertimers()
+                     End Sub)
+    End Sub
+
+    <Fact>
     Public Sub PlaybackPlaysTheFramesSoundEachTimeAndTheSoundIsSavedAndLoaded()
         MakerApp.Run(Sub()
                          MakerApp.Fresh()

@@ -11,6 +11,10 @@ Public Class ControlTests
                          f.ButtonMoveYpos.PerformClick()
                          f.TextBox11.Text = "5"
                          Assert.Equal(10, body.A.GetPosition.y, 2)
+                         Dim at As TV_3DVECTOR = body.A.GetPosition
+                         f.ButtonMoveXpos.PerformClick()
+                         Assert.Equal(at.x + 5, body.A.GetPosition.x, 2)
+                         Assert.Equal(at.z, body.A.GetPosition.z, 2)
                          f.Button45.PerformClick()
                          Assert.Equal(15, body.A.GetRotation.y, 1)
                          f.Button57.PerformClick()
@@ -34,6 +38,11 @@ Public Class ControlTests
                          selectobject(body.index) : selectbone(1)
                          f.ButtonMoveYpos.PerformClick()
                          Assert.Equal(start + 10, body.A.GetBonePosition(1).y, 2)
+                         Dim at As TV_3DVECTOR = body.A.GetBonePosition(1)
+                         selectobject(body.index) : selectbone(1)
+                         f.ButtonMoveXpos.PerformClick()
+                         Assert.Equal(at.x + positionsnap, body.A.GetBonePosition(1).x, 2)
+                         Assert.Equal(at.z, body.A.GetBonePosition(1).z, 2)
                          f.Button45.PerformClick()
                          f.Button45.PerformClick()
                          Assert.Equal(Math.Cos(15 * Math.PI / 180), body.bonequat(1).w, 3)

@@ -54,6 +54,23 @@ Public Class HistoryTests
     End Sub
 
     <Fact>
+    Public Sub PastTwentyStepsTheOldestIsDropped()
+        MakerApp.Run(Sub()
+                         MakerApp.Fresh()
+                         PartTests.DropPart("Body.tva", 0.5, 0.5)
+                         selectobject(1)
+                         For i As Integer = 1 To 25
+                             controlmovement("y", 10)
+                         Next
+                         Dim undone As Integer = 0
+                         While History.ContainsKey(hist - 1)
+                             Undo() : undone += 1
+                         End While
+                         Assert.Equal(19, undone)
+                     End Sub)
+    End Sub
+
+    <Fact>
     Public Sub DeletingActionBCanBeUndone()
         MakerApp.Run(Sub()
                          MakerApp.Fresh()

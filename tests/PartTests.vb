@@ -32,6 +32,21 @@ Public Class PartTests
                          Assert.Equal(before.y + 10, arm.A.GetPosition.y, 2)
                      End Sub)
     End Sub
+
+    <Fact>
+    Public Sub AttachingToATurnedPartKeepsThePartWhereItStands()
+        MakerApp.Run(Sub()
+                         MakerApp.Fresh()
+                         Dim body As things = DropPart("Body.tva", 0.5, 0.5)
+                         Dim head As things = DropPart("Head.tva", 0.25, 0.8)
+                         selectobject(body.index)
+                         ControlRotation("csy", 90)
+                         Dim stood As TV_3DVECTOR = head.MyCog.GlobalPosition
+                         head.ConnectTo(body)
+                         Dim r = Function(v As TV_3DVECTOR) {Math.Round(v.x, 2), Math.Round(v.y, 2), Math.Round(v.z, 2)}
+                         Assert.Equal(r(stood), r(head.MyCog.GlobalPosition))
+                     End Sub)
+    End Sub
 End Class
 
 <Collection("Maker")>
@@ -78,24 +93,37 @@ Public Class PickTests
                          Dim body As things = PartTests.DropPart("Body.tva", 0.5, 0.5)
                          Base()
                          Dim start As TV_3DVECTOR = body.Position
+                         Assert.True(MakerApp.Aim("x"))
+                         Dim handle As TVMesh = TVcore.CollisionResult.GetCollisionMesh ' its arrow runs along its own z
+                         Dim along As TV_3DVECTOR = TVcore.tvMath.VSubtract(handle.GetWorldPosition(New TV_3DVECTOR(0, 0, 1)), handle.GetWorldPosition(New TV_3DVECTOR(0, 0, 0)))
+                         Assert.True(Math.Abs(along.x) > Math.Abs(along.z))
                          Assert.True(MakerApp.Aim("z"))
                          Drag(200)
-                         Assert.NotEqual(start.x, body.Position.x)
+                         Assert.NotEqual(start.z, body.Position.z)
+                         Assert.Equal(start.x, body.Position.x)
                          Base()
                          Assert.True(MakerApp.Aim("csy"))
                          Drag(60)
                          Assert.Equal(60, body.A.GetRotation.y, 1)
                          Base()
-                         Assert.True(MakerApp.Aim("y"))
+                         Assert.True(MakerApp.Aim("x"))
                      End Sub)
         MakerApp.Key("keydown", "shift")
         Try
             MakerApp.Run(Sub()
                              Dim body As things = Objects(selectedobject)
+                             Dim aim As Integer = Input.tmpMouseX
                              Drag(200)
-                             Assert.True(body.bonescale(1).y > 1)
+                             Assert.True(body.bonescale(1).x > 1)
+                             Assert.Equal(1, body.bonescale(1).z)
                              Dim s As TV_3DVECTOR = body.A.GetScale
                              Assert.Equal({1.0F, 1.0F, 1.0F}, {s.x, s.y, s.z})
+                             Dim scaled As Single = body.bonescale(1).x
+                             setlock(True)
+                             Input.tmpMouseX = aim
+                             Drag(200)
+                             setlock(False)
+                             Assert.Equal(scaled, body.bonescale(1).x)
                          End Sub)
         Finally
             MakerApp.Key("keyup", "shift")

@@ -91,6 +91,24 @@ Public Class SaveLoadTests
     End Sub
 
     <Fact>
+    Public Sub AMonsterSavedWithoutItsScaleFieldLoads()
+        MakerApp.Run(Sub()
+                         MakerApp.Fresh()
+                         PartTests.DropPart("Body.tva", 0.5, 0.5)
+                         Dim file As String = Temp("h4-six.png")
+                         SaveObject(file)
+                         Dim latin As Text.Encoding = Text.Encoding.GetEncoding("iso-8859-1")
+                         Dim data As String = IO.File.ReadAllText(file, latin)
+                         Dim tail As String = "~,~" & vbCrLf & Loader.MonsterScale & vbCrLf
+                         Assert.EndsWith(tail, data)
+                         IO.File.WriteAllText(file, data.Replace(tail, "~," & vbCrLf), latin)
+                         Open(file)
+                         Assert.Single(Objects)
+                         Assert.Single(History)
+                     End Sub)
+    End Sub
+
+    <Fact>
     Public Sub BlockKeepsItsScaleAndItemItsMountSlot()
         MakerApp.Run(Sub()
                          MakerApp.Fresh()

@@ -258,6 +258,8 @@ Namespace MTV3D65
         End Sub
         Public Sub EndRender()
         End Sub
+        Public Sub Destroy()
+        End Sub
 
         ''' <summary>A PNG of the surface's size, in its background colour.</summary>
         Public Function SaveTexture(ByVal file As String, Optional ByVal format As CONST_TV_IMAGEFORMAT = CONST_TV_IMAGEFORMAT.TV_IMAGE_PNG) As Boolean
