@@ -127,27 +127,27 @@ Partial Public Class MakerDisplay
     End Sub
 
     Private Sub PictureBox7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox7.Click
-        ParticleColorDialog.Color = PictureBox7.BackColor
-        ParticleColorDialog.ShowDialog()
-        PictureBox7.BackColor = ParticleColorDialog.Color
+        If ParticleColorDialog.ShowDialog() = DialogResult.OK Then
+            PictureBox7.BackColor = ParticleColorDialog.Color
+        End If
     End Sub
 
     Private Sub PictureBox8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox8.Click
-        ParticleColorDialog.Color = PictureBox8.BackColor
-        ParticleColorDialog.ShowDialog()
-        PictureBox8.BackColor = ParticleColorDialog.Color
+        If ParticleColorDialog.ShowDialog() = DialogResult.OK Then
+            PictureBox8.BackColor = ParticleColorDialog.Color
+        End If
     End Sub
 
     Private Sub PictureBox9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox9.Click
-        ParticleColorDialog.Color = PictureBox9.BackColor
-        ParticleColorDialog.ShowDialog()
-        PictureBox9.BackColor = ParticleColorDialog.Color
+        If ParticleColorDialog.ShowDialog() = DialogResult.OK Then
+            PictureBox9.BackColor = ParticleColorDialog.Color
+        End If
     End Sub
 
     Private Sub PictureBox10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox10.Click
-        ParticleColorDialog.Color = PictureBox10.BackColor
-        ParticleColorDialog.ShowDialog()
-        PictureBox10.BackColor = ParticleColorDialog.Color
+        If ParticleColorDialog.ShowDialog() = DialogResult.OK Then
+            PictureBox10.BackColor = ParticleColorDialog.Color
+        End If
     End Sub
 
     ''' <summary>

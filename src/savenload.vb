@@ -312,14 +312,17 @@ Module savenload
 
         Dim DirectExport As New DirectExport()
 
-        DirectExport.SaveMeshGroupToX(meshjoin, filename, 0)
+        ' The meshes are restored even when the write fails, so none is left in the scene.
+        Try
+            DirectExport.SaveMeshGroupToX(meshjoin, filename, 0)
+        Finally
+            For Each joo As KeyValuePair(Of Integer, things) In monsterstuff.Objects
 
-        For Each joo As KeyValuePair(Of Integer, things) In monsterstuff.Objects
-
-            joo.Value.MushMesh()
+                joo.Value.MushMesh()
 
 
-        Next
+            Next
+        End Try
 
     End Sub
 

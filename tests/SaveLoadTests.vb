@@ -15,6 +15,33 @@ Public Class SaveLoadTests
         Return shown
     End Function
 
+    ''' <summary>Presses a button whose dialog asks where to write, types the path into that dialog
+    ''' on the display (xdotool) and closes the message boxes that follow; returns their texts.
+    ''' Call it outside Run.</summary>
+    Friend Shared Function WriteTo(ByVal file As String, ByVal press As Action) As List(Of String)
+        Dim texts As New List(Of String), boxes As Integer
+        Dim pressed As IAsyncResult = MakerApp.Form.BeginInvoke(press)
+        Dim info As New ProcessStartInfo("xdotool", "search --sync --name ""^Save As$"" sleep 1 windowfocus --sync type " & file) With {.UseShellExecute = False}
+        Using p As Process = Process.Start(info)
+            p.WaitForExit()
+        End Using
+        Using p As Process = Process.Start(New ProcessStartInfo("xdotool", "key Return") With {.UseShellExecute = False})
+            p.WaitForExit()
+        End Using
+        Do
+            Threading.Thread.Sleep(1000)
+            boxes = 0
+            MakerApp.Run(Sub()
+                             For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(d) d.Modal).ToList()
+                                 texts.Add(CStr(f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                                 f.DialogResult = DialogResult.OK : boxes += 1
+                             Next
+                         End Sub)
+        Loop While boxes > 0
+        MakerApp.Form.EndInvoke(pressed)
+        Return texts
+    End Function
+
     ''' <summary>Opens a saved creation as ToolStripButton4 does once its dialog is confirmed.</summary>
     Friend Shared Sub Open(ByVal file As String)
         ClearMonster() : ClearHistory()
@@ -106,6 +133,37 @@ Public Class SaveLoadTests
                          Assert.Single(Objects)
                          Assert.Single(History)
                      End Sub)
+    End Sub
+
+    ''' <summary>Save, Save Image, Export.X and the animation's Export, each into a folder that is
+    ''' not there: one message, the error, and no success.</summary>
+    <Fact>
+    Public Sub AFailedWriteIsShownAndNotCalledASuccess()
+        Dim f As MakerDisplay = MakerApp.Form
+        Dim bad As String = "/nonexistent/h4-fail"
+        MakerApp.Run(Sub()
+                         MakerApp.Fresh()
+                         PartTests.DropPart("Body.tva", 0.5, 0.5)
+                     End Sub)
+        Dim said As New List(Of List(Of String))
+        said.Add(WriteTo(bad & ".png", Sub() f.ToolStripButton1.PerformClick()))
+        said.Add(WriteTo(bad & ".png", Sub() f.ToolStripButton5.PerformClick()))
+        said.Add(WriteTo(bad & ".x", Sub() f.Export.PerformClick()))
+        MakerApp.Run(Sub()
+                         MakerApp.Fresh()
+                         Assert.Equal(0, PartTests.DropPart("Body.tva", 0.5, 0.5).Position.y, 1) ' on the ground, as no baked mesh is left
+                     End Sub)
+        MakerApp.Run(Sub()
+                         f.TabControl1.SelectedTab = f.TabPage1
+                         f.Button7.PerformClick()
+                     End Sub)
+        said.Add(WriteTo(bad & ".mpa", Sub() f.Button23.PerformClick()))
+        MakerApp.Run(Sub()
+                         f.Button17.PerformClick()
+                         f.TabControl1.SelectedTab = f.Parts
+                         f.stopothertimers()
+                     End Sub)
+        Assert.All(said, Sub(texts) Assert.NotEqual("Successful Export", Assert.Single(texts)))
     End Sub
 
     <Fact>
