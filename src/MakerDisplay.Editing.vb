@@ -93,12 +93,12 @@ Partial Public Class MakerDisplay
                 Dim selectedpart As Integer = matselection(0)
                 SyncLock monsterstuff.Objects
                     If Monsterstuff.Objects.ContainsKey(selectedpart) Then
-                        Dim teash As String = TextureFactory.GetTextureInfo(Monsterstuff.Objects(selectedpart).Texture).Name
-                        Dim teesplit() As String = teash.Split("\")
+                        Dim textureName As String = TextureFactory.GetTextureInfo(Monsterstuff.Objects(selectedpart).Texture).Name
+                        Dim textureFolderAndFile() As String = textureName.Split("\")
                         ' Assigning the folder name refills the texture list and selects its first
                         ' file, and that handler puts a new texture on matsphere, so the part's
                         ' texture is put on after it.
-                        ComboBox2.SelectedItem = teesplit(0)
+                        ComboBox2.SelectedItem = textureFolderAndFile(0)
                         seltexture = Monsterstuff.Objects(selectedpart).Texture
                         matsphere.SetTexture(seltexture)
 
@@ -215,11 +215,7 @@ Partial Public Class MakerDisplay
 
         If SaveFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
             Try
-                Dim myStream As String
-                Dim myName As String
-                myStream = SaveFileDialog1.FileName
-                myName = myStream
-                SaveObject(myName)
+                SaveObject(SaveFileDialog1.FileName)
             Catch Ex As Exception
                 MsgBox(Ex.Message)
             Finally
@@ -341,16 +337,13 @@ Partial Public Class MakerDisplay
             OpenFileDialog1.InitialDirectory = AppPath & "\Creations"
             If OpenFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
                 Try
-                    Dim myStream As String
-
                     ' The old creation and its history are cleared before loading, so undo cannot
                     ' step back into the previous creation. After that, a fresh monster is set up,
                     ' the file is loaded onto it, and triangles are recomputed from the loaded
                     ' parts.
                     monsterstuff.ClearMonster() : ClearHistory()
                     startnewmonster()
-                    myStream = OpenFileDialog1.FileName
-                    PNGLoader(myStream)
+                    PNGLoader(OpenFileDialog1.FileName)
                     updatetriangles()
                     ' The loaded type is normalized. "Monster" stays as it is, "Stuff" becomes
                     ' "Block", and any other value becomes "Item".
@@ -398,16 +391,16 @@ Partial Public Class MakerDisplay
     End Sub
 
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click 'idle
-        SelectandstartAni(0)
+        SelectandstartAni(WorkingAni.idle)
     End Sub
 
     ''' <summary>
-    ''' wa indexes Anis. The buttons pass 0 for idle, 1 for walk and 2 to 5 for the attacks. Other
+    ''' slot indexes Anis. The buttons pass 0 for idle, 1 for walk and 2 to 5 for the attacks. Other
     ''' timers are stopped and the editing tools are hidden while the animation panel is shown.
     ''' </summary>
-    Public Sub SelectandstartAni(ByVal wa As Integer)
+    Public Sub SelectandstartAni(ByVal slot As Integer)
         selectobject(0)
-        CurrentAnimation = wa
+        CurrentAnimation = slot
         stopothertimers()
 
         Panel1.Visible = True
@@ -418,7 +411,7 @@ Partial Public Class MakerDisplay
         AnimateTimer.Start()
 
         ' The animation for the chosen slot is loaded after the animation timer has been started.
-        LoadAnimation(Anis(wa))
+        LoadAnimation(Anis(slot))
     End Sub
 
     Private Sub PlaybackTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PlaybackTimer.Tick
@@ -475,13 +468,7 @@ Partial Public Class MakerDisplay
 
         If SaveFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
             Try
-                Dim myStream As String
-                Dim myName As String
-                myStream = SaveFileDialog1.FileName
-                myName = myStream
-                Dim da$
-                da = SaveAnimation()
-                File.WriteAllText(myName, da)
+                File.WriteAllText(SaveFileDialog1.FileName, SaveAnimation())
 
             Catch Ex As Exception
                 MsgBox(Ex.Message)
@@ -497,12 +484,10 @@ Partial Public Class MakerDisplay
             OpenFileDialog1.RestoreDirectory = True
             If OpenFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
                 Try
-                    Dim myStream As String
-                    myStream = OpenFileDialog1.FileName
                     'reads in all the savefile data and distributes it to the appropriate variables
                     Dim myData As String, myReader As StreamReader
                     ' The whole file is read as text and passed to LoadAnimation in one piece.
-                    myReader = New StreamReader(myStream)
+                    myReader = New StreamReader(OpenFileDialog1.FileName)
                     myData = myReader.ReadToEnd
                     myReader.Close()
                     LoadAnimation(myData)
@@ -548,23 +533,23 @@ Partial Public Class MakerDisplay
     End Sub
 
     Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click 'WALK 
-        SelectandstartAni(1)
+        SelectandstartAni(WorkingAni.walk)
     End Sub
 
-    Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button9.Click 'Attack a
-        SelectandstartAni(2)
+    Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button9.Click 'Action B
+        SelectandstartAni(WorkingAni.b)
     End Sub
 
-    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click 'attack b
-        SelectandstartAni(3)
+    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click 'Action A
+        SelectandstartAni(WorkingAni.a)
     End Sub
 
-    Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click 'attack c
-        SelectandstartAni(4)
+    Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click 'Trick
+        SelectandstartAni(WorkingAni.trick)
     End Sub
 
-    Private Sub Button12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button12.Click 'attack d
-        SelectandstartAni(5)
+    Private Sub Button12_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button12.Click 'Death
+        SelectandstartAni(WorkingAni.die)
     End Sub
 
     Private Sub ToolStripButton2_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton2.Click
@@ -623,11 +608,9 @@ Partial Public Class MakerDisplay
         PlaybackTimer.Stop()
         AnimateTimer.Stop()
         Dim d As String = SaveAnimation()
-        Dim tempnum As Integer
         ' The edited animation goes into the Anis slot for CurrentAnimation. It is also written to
         ' a file named after that slot in the current working directory, for example "temp-2.mpa".
-        tempnum = CInt(CurrentAnimation)
-        Anis(tempnum) = d
+        Anis(CurrentAnimation) = d
         File.WriteAllText("temp-" & CurrentAnimation.ToString & ".mpa", d)
 
         Panel1.Visible = False
@@ -660,7 +643,7 @@ Partial Public Class MakerDisplay
         rez = MsgBox("Delete Idle Animation?", MsgBoxStyle.YesNo, "Hey, Listen!")
         If rez = MsgBoxResult.Yes Then
             ' "none" marks an empty animation slot.
-            Anis(0) = "none"
+            Anis(WorkingAni.idle) = "none"
         End If
         ' The animation data is rechecked even when the answer is No.
         checkanimationdata()
@@ -671,7 +654,7 @@ Partial Public Class MakerDisplay
         Dim rez As MsgBoxResult
         rez = MsgBox("Delete Walk Animation?", MsgBoxStyle.YesNo, "Hey, Listen!")
         If rez = MsgBoxResult.Yes Then
-            Anis(1) = "none"
+            Anis(WorkingAni.walk) = "none"
         End If
         checkanimationdata()
         dohistory = True : MakeChange()
@@ -681,7 +664,7 @@ Partial Public Class MakerDisplay
         Dim rez As MsgBoxResult
         rez = MsgBox("Delete B Animation?", MsgBoxStyle.YesNo, "Hey, Listen!")
         If rez = MsgBoxResult.Yes Then
-            Anis(2) = "none"
+            Anis(WorkingAni.b) = "none"
         End If
         checkanimationdata()
         dohistory = True : MakeChange()
@@ -691,7 +674,7 @@ Partial Public Class MakerDisplay
         Dim rez As MsgBoxResult
         rez = MsgBox("Delete A Animation?", MsgBoxStyle.YesNo, "Hey, Listen!")
         If rez = MsgBoxResult.Yes Then
-            Anis(3) = "none"
+            Anis(WorkingAni.a) = "none"
         End If
         checkanimationdata()
         dohistory = True : MakeChange()
@@ -701,7 +684,7 @@ Partial Public Class MakerDisplay
         Dim rez As MsgBoxResult
         rez = MsgBox("Delete Trick Animation?", MsgBoxStyle.YesNo, "Hey, Listen!")
         If rez = MsgBoxResult.Yes Then
-            Anis(4) = "none"
+            Anis(WorkingAni.trick) = "none"
         End If
         checkanimationdata()
         dohistory = True : MakeChange()
@@ -711,7 +694,7 @@ Partial Public Class MakerDisplay
         Dim rez As MsgBoxResult
         rez = MsgBox("Delete Death Animation?", MsgBoxStyle.YesNo, "Hey, Listen!")
         If rez = MsgBoxResult.Yes Then
-            Anis(5) = "none"
+            Anis(WorkingAni.die) = "none"
         End If
         checkanimationdata()
         dohistory = True : MakeChange()
@@ -742,11 +725,11 @@ Partial Public Class MakerDisplay
 
     Private Sub Button37_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button37.Click
         SyncLock monsterstuff.Objects
-            For Each ina In monsterstuff.Objects
+            For Each part In monsterstuff.Objects
                 SyncLock matselection
                     ' Keys already in the selection are skipped, so each part is listed once.
-                    If Not matselection.Contains(ina.Key) Then
-                        matselection.Add(ina.Key)
+                    If Not matselection.Contains(part.Key) Then
+                        matselection.Add(part.Key)
                     End If
                 End SyncLock
             Next
@@ -755,10 +738,10 @@ Partial Public Class MakerDisplay
 
     Private Sub Button35_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button35.Click
         SyncLock monsterstuff.objects
-            For Each ina In Monsterstuff.Objects
+            For Each part In Monsterstuff.Objects
                 SyncLock matselection
-                    If matselection.Contains(ina.Key) Then
-                        matselection.Remove(ina.Key)
+                    If matselection.Contains(part.Key) Then
+                        matselection.Remove(part.Key)
                     End If
                 End SyncLock
             Next

@@ -10,15 +10,13 @@ Partial Public Class MakerDisplay
     ''' </summary>
     Private Sub ToolStripButton3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButton3.Click
         SyncLock monsterstuff.Objects
-            Dim filenames As String
             OpenFileDialog1 = New OpenFileDialog()
             OpenFileDialog1.Filter = "Maker Files (*.png)|*.png"
             OpenFileDialog1.InitialDirectory = AppPath & "\Creations"
             If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
                 Try
 
-                    filenames = OpenFileDialog1.FileName
-                    Loader.Import(filenames)
+                    Loader.Import(OpenFileDialog1.FileName)
                     updatetriangles()
                     ' Reduces the loaded type to one of the three values ComboBox1 offers.
                     ' "Monster" is kept, "Stuff" becomes "Block", and any other value becomes
@@ -101,9 +99,7 @@ Partial Public Class MakerDisplay
 
         If SaveFileDialog1.ShowDialog() = DialogResult.OK Then
             Try
-                Dim str As String
-                str = SaveFileDialog1.FileName
-                ExportMesh(str)
+                ExportMesh(SaveFileDialog1.FileName)
                 MsgBox("Successful Export")
             Catch Ex As Exception
                 MsgBox(Ex.Message)
@@ -124,11 +120,9 @@ Partial Public Class MakerDisplay
 
         If SaveFileDialog1.ShowDialog() = DialogResult.OK Then
             Try
-                Dim str As String
-                str = SaveFileDialog1.FileName
                 ' TakePicture runs before Engine.Screenshot writes the PNG. Keep that order.
                 TakePicture()
-                Engine.Screenshot(str, CONST_TV_IMAGEFORMAT.TV_IMAGE_PNG)
+                Engine.Screenshot(SaveFileDialog1.FileName, CONST_TV_IMAGEFORMAT.TV_IMAGE_PNG)
                 MsgBox("Successful Export")
             Catch Ex As Exception
                 MessageBox.Show("Cannot read file from disk. Original error: " & Ex.Message)
@@ -197,9 +191,6 @@ Partial Public Class MakerDisplay
 
 
     Private Sub Button64_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button64.Click
-        Dim vec As TV_3DVECTOR
-        vec = _
-        globals.Vector3(CSng(Val(TextBox3.Text)), CSng(Val(TextBox4.Text)), CSng(Val(TextBox5.Text)))
         If Animation.islocked = False Then
             If msphere.conboneid = 0 Then
                 ' (0, 0, 0, 1) is the identity quaternion, so this clears the rotation.
@@ -313,12 +304,12 @@ Partial Public Class MakerDisplay
     Private Sub NumericUpDown1_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumericUpDown1.ValueChanged
         ' The startedup guard keeps selmat from being used before setup.
         If startedup Then
-            Dim numero As Single
+            Dim newOpacity As Single
             ' Convert.ToInt32 rounds the decimal first, then the result is scaled by 0.1. For
             ' example, 7 gives 0.7 opacity.
-            numero = (Convert.ToInt32(NumericUpDown1.Value) * 0.1)
+            newOpacity = (Convert.ToInt32(NumericUpDown1.Value) * 0.1)
 
-            MFact.SetOpacity(selmat, numero)
+            MFact.SetOpacity(selmat, newOpacity)
             ' NumericUpDown1's value must lie within HScrollBar1's range.
             HScrollBar1.Value = CInt(NumericUpDown1.Value)
         End If

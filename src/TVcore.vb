@@ -115,22 +115,22 @@ Module TVcore
         Anis(4) = "none"
         Anis(5) = "none"
         startedup = True
-        Dim groundmaterial As Integer
-        groundmaterial = TextureFactory.LoadTexture("data\g.png", "g", 1000, 1000, CONST_TV_COLORKEY.TV_COLORKEY_USE_ALPHA_CHANNEL, False)
+        Dim groundtexture As Integer
+        groundtexture = TextureFactory.LoadTexture("data\g.png", "g", 1000, 1000, CONST_TV_COLORKEY.TV_COLORKEY_USE_ALPHA_CHANNEL, False)
         groundobject = Scene.CreateMeshBuilder("monsterground")
         ' The grid spans -10000 to 10000 on X and Z. After SetScale(0.5) it covers -5000 to 5000.
-        groundobject.AddFloorGrid(groundmaterial, 10000, 10000, -10000, -10000, 10, 10, 0, 10, 10)
+        groundobject.AddFloorGrid(groundtexture, 10000, 10000, -10000, -10000, 10, 10, 0, 10, 10)
         groundobject.SetLightingMode(CONST_TV_LIGHTINGMODE.TV_LIGHTMODE_WHITELIGHTING)
         groundobject.SetCullMode(CONST_TV_CULLING.TV_BACK_CULL)
-        Dim lb2 As Integer = MFact.CreateLightMaterial(1, 1, 1, 0.6, 1, 0, "meh")
-        groundobject.SetMaterial(lb2)
+        Dim groundlight As Integer = MFact.CreateLightMaterial(1, 1, 1, 0.6, 1, 0, "meh")
+        groundobject.SetMaterial(groundlight)
         groundobject.SetBlendingMode(CONST_TV_BLENDINGMODE.TV_BLEND_ALPHA)
         groundobject.SetScale(0.5, 0.5, 0.5)
         groundobject.Enable(False)
         groundobject.SetAlphaTest(True)
         groundobject.MoveRelative(0.5, 0, 0.5)
-        Dim gb As Integer = TextureFactory.LoadTexture(AppPath + "/data/avatarref.png", "A", -1, -1, CONST_TV_COLORKEY.TV_COLORKEY_USE_ALPHA_CHANNEL)
-        avamesh = Scene.CreateBillboard(gb, 150, 0, 0, 70, 160)
+        Dim avatartexture As Integer = TextureFactory.LoadTexture(AppPath + "/data/avatarref.png", "A", -1, -1, CONST_TV_COLORKEY.TV_COLORKEY_USE_ALPHA_CHANNEL)
+        avamesh = Scene.CreateBillboard(avatartexture, 150, 0, 0, 70, 160)
         avamesh.SetAlphaToCoverage(True)
         avamesh.SetTextureClamping(True)
         avamesh.Enable(False)
@@ -169,12 +169,8 @@ Module TVcore
         ' The overlay is twice the display in each axis, so an 800x600 display gives a 1600x1200
         ' overlay.
         Overlay = Scene.CreateRenderSurfaceEx(wid * 2, hgt * 2, CONST_TV_RENDERSURFACEFORMAT.TV_RENDERSURFACE_FORMAT_A8R8G8B8, True, False, 1)
-        Dim somecolor As TV_COLOR = globals.TVColor(0, 0, 0, 0.0)
-        Dim lc As Integer = somecolor.GetIntColor
-        Overlay.SetBackgroundColor(lc)
+        Overlay.SetBackgroundColor(globals.TVColor(0, 0, 0, 0.0).GetIntColor)
         RenderSurface = Scene.CreateRenderSurfaceEx(wid, hgt, CONST_TV_RENDERSURFACEFORMAT.TV_RENDERSURFACE_FORMAT_A8R8G8B8, True, True, 0.25) 'renders the scene to a buffer, with a zbuffer
-        Dim camv As TV_3DVECTOR
-        camv = globals.Vector3(-10, 5000, 0)
         Effect.InitGlowEffect(RenderSurface) 'applies glow effect to render surface, could also have edgy effect
         Effect.SetGlowParameters(globals.TVColor(1.0, 1.0, 1.0, 1.0), 0.9, 1) 'sets the glow effect, color, brightness, radius
 
@@ -255,27 +251,27 @@ Module TVcore
     ''' cycle would recurse without end.
     ''' </summary>
     Public Function copything(ByVal num As Integer) As Integer
-        Dim aobject As New things
-        aobject.Dupe(Objects(num))
-        aobject.filename = Objects(num).filename
+        Dim copy As New things
+        copy.Dupe(Objects(num))
+        copy.filename = Objects(num).filename
         ' The copy is detached before it takes the source's position and rotation, so only its own
         ' copied children are attached to it below.
-        aobject.Disconnect()
+        copy.Disconnect()
 
-        aobject.Position = Objects(num).Position
-        aobject.Quaternion = Objects(num).Quaternion
+        copy.Position = Objects(num).Position
+        copy.Quaternion = Objects(num).Quaternion
 
-        Dim newnumb As Integer
+        Dim childcopy As Integer
         For Each thing As KeyValuePair(Of Integer, things) In Objects(num).Children
-            newnumb = copything(thing.Key)
+            childcopy = copything(thing.Key)
             ' setbase before ConnectTo and restoreBase after it keep whatever setbase stores
             ' across the attach.
-            Objects(newnumb).setbase()
-            Objects(newnumb).ConnectTo(aobject)
-            Objects(newnumb).restoreBase()
+            Objects(childcopy).setbase()
+            Objects(childcopy).ConnectTo(copy)
+            Objects(childcopy).restoreBase()
 
         Next
-        Return aobject.index
+        Return copy.index
 
     End Function
     Public Sub MonsterLoop()
@@ -426,18 +422,17 @@ Module TVcore
     Public Sub doconversions()
         Dim di As New System.IO.DirectoryInfo(My.Application.Info.DirectoryPath & "\TVA\conversion\")
         Dim smallfile As System.IO.FileInfo
-        Dim Files() As System.IO.FileInfo = di.GetFiles("*.tva")
-        Dim Files2() As System.IO.FileInfo = di.GetFiles("*.X")
+        Dim tvaFiles() As System.IO.FileInfo = di.GetFiles("*.tva")
+        Dim xFiles() As System.IO.FileInfo = di.GetFiles("*.X")
 
-        Dim list1 As List(Of String) = New List(Of String)
-        Dim list2 As List(Of String) = New List(Of String)
+        Dim converted As List(Of String) = New List(Of String)
 
-        For Each smallfile In Files
-            list1.Add(System.IO.Path.GetFileNameWithoutExtension(smallfile.Name))
+        For Each smallfile In tvaFiles
+            converted.Add(System.IO.Path.GetFileNameWithoutExtension(smallfile.Name))
         Next
 
-        For Each smallfile In Files2
-            If list1.Contains(System.IO.Path.GetFileNameWithoutExtension(smallfile.Name)) = False Then
+        For Each smallfile In xFiles
+            If converted.Contains(System.IO.Path.GetFileNameWithoutExtension(smallfile.Name)) = False Then
                 Dim someactor As TVActor
                 someactor = Scene.CreateActor
 
@@ -454,7 +449,7 @@ Module TVcore
     Public AutoCamPos As TV_3DVECTOR
     Public camerafocusnode As TVNode
     Public Sub MoveTheCamera()
-        Dim wtf As TV_3DVECTOR
+        Dim target As TV_3DVECTOR
         Try
             If iskeyup(CONST_TV_KEY.TV_KEY_END) Then
                 FocusHeight = FocusHeight - 5
@@ -467,7 +462,7 @@ Module TVcore
             If autocam = False Then
                 DoAutoCam()
 
-                wtf = AutoCamPos
+                target = AutoCamPos
                 ' autocamzoom is at least 200, so with this floor zzoom never drops below 0 here.
                 ' The zoom clamp below then raises it to at least 5.
                 If autocamzoomplus < -200 Then
@@ -476,39 +471,36 @@ Module TVcore
                 zzoom = autocamzoom + autocamzoomplus
 
             Else
-                ' If these timers are off, wtf keeps its zero default with no FocusHeight. If they
-                ' are on but nothing matches, wtf is zero plus FocusHeight.
+                ' If these timers are off, target keeps its zero default with no FocusHeight. If they
+                ' are on but nothing matches, target is zero plus FocusHeight.
                 If MakerDisplay.Timer1.Enabled = True Or MakerDisplay.ParticleTimer.Enabled = True Then
                     If msphere.conboneid <> 0 And Objects.ContainsKey(msphere.connectid) Then
-                        wtf = Objects(msphere.connectid).A.GetBonePosition(msphere.conboneid)
+                        target = Objects(msphere.connectid).A.GetBonePosition(msphere.conboneid)
                     ElseIf msphere.connectid <> 0 And Objects.ContainsKey(msphere.connectid) Then
-                        wtf = globals.Vector3(0, 0, 0)
-                        wtf = Objects(msphere.connectid).A.GetWorldPosition(wtf)
+                        target = globals.Vector3(0, 0, 0)
+                        target = Objects(msphere.connectid).A.GetWorldPosition(target)
 
                     ElseIf msphere.connectedparticle <> 0 And Particles.ContainsKey(msphere.connectedparticle) Then
-                        wtf = Particles(msphere.connectedparticle).emesh.GetPosition()
+                        target = Particles(msphere.connectedparticle).emesh.GetPosition()
 
                     End If
 
-                    tvMath.TVVec3Add(wtf, wtf, globals.Vector3(0, FocusHeight, 0))
+                    tvMath.TVVec3Add(target, target, globals.Vector3(0, FocusHeight, 0))
                 End If
 
             End If
 
             Dim dist As Single
-            dist = tvMath.GetDistanceVec3D(camerafocusnode.GetPosition, wtf)
+            dist = tvMath.GetDistanceVec3D(camerafocusnode.GetPosition, target)
             ' The focus node eases toward the target by dist/100*tlapse each frame. For example,
             ' dist 500 and tlapse 16 move it 80 units. A tlapse above 100 makes the step longer
             ' than the distance.
             If dist > 0.01 Then
-                camerafocusnode.LookAtPoint(wtf, False)
+                camerafocusnode.LookAtPoint(target, False)
                 camerafocusnode.MoveRelative(dist / 100 * tlapse, 0, 0)
-                wtf = camerafocusnode.GetPosition
+                target = camerafocusnode.GetPosition
             End If
 
-            Dim pre As TV_3DVECTOR = tvMath.MoveAroundPoint(wtf, zzoom, rotate, -rotate2)
-            Dim olddis As TV_3DVECTOR
-            olddis = Camera.GetPosition
             Dim current As TV_3DVECTOR
 
             ' zzoommin is forced to 5 every frame, overriding any value set elsewhere.
@@ -542,10 +534,10 @@ Module TVcore
                     rotate2 = -80
                 End If
             End If
-            current = tvMath.MoveAroundPoint(wtf, zzoom, rotate, -rotate2)
+            current = tvMath.MoveAroundPoint(target, zzoom, rotate, -rotate2)
             Camera.SetViewFrustum(15, 30000)
             Camera.SetPosition(current.x, current.y, current.z)
-            Camera.SetLookAt(wtf.x, wtf.y, wtf.z)
+            Camera.SetLookAt(target.x, target.y, target.z)
 
 
 
@@ -561,17 +553,16 @@ Module TVcore
     ''' extent, with X and Z fixed at 0.
     ''' </summary>
     Public Sub DoAutoCam()
-        Dim wtf, bbmin, bbmax, boxmax, scale As TV_3DVECTOR
+        Dim bbmin, boxmin, bbmax, boxmax As TV_3DVECTOR
 
         Dim result As Single
         ' These are sentinels. With no objects they stay at ±999999, the midpoint Y is 0, and the
         ' distance is clamped to zzoommax.
-        wtf = globals.Vector3(999999, 999999, 999999)
+        bbmin = globals.Vector3(999999, 999999, 999999)
         bbmax = globals.Vector3(-999999, -999999, -999999)
         For Each t As KeyValuePair(Of Integer, things) In Objects
-            scale = t.Value.A.GetScale
-            t.Value.A.GetBoundingBox(bbmin, boxmax)
-            tvMath.TVVec3Minimize(wtf, bbmin, wtf)
+            t.Value.A.GetBoundingBox(boxmin, boxmax)
+            tvMath.TVVec3Minimize(bbmin, boxmin, bbmin)
             tvMath.TVVec3Maximize(bbmax, boxmax, bbmax)
 
 
@@ -579,10 +570,10 @@ Module TVcore
 
 
         ' For example, boxes from y 0 to 100 give AutoCamPos.y 50 before FocusHeight is added.
-        tvMath.TVVec3Lerp(AutoCamPos, globals.Vector3(0, bbmax.y, 0), globals.Vector3(0, wtf.y, 0), 0.5)
+        tvMath.TVVec3Lerp(AutoCamPos, globals.Vector3(0, bbmax.y, 0), globals.Vector3(0, bbmin.y, 0), 0.5)
         AutoCamPos.y = AutoCamPos.y + FocusHeight
 
-        result = tvMath.TVVec3Distance(bbmax, wtf)
+        result = tvMath.TVVec3Distance(bbmax, bbmin)
         If result < 200 Then
             result = 200
         End If
