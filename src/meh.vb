@@ -15,9 +15,7 @@ Public Module meh
     ''' throw.
     ''' </summary>
     Public Function TVColToSysCol(ByVal TVCol As TV_COLOR) As System.Drawing.Color
-        Dim TheCol As New System.Drawing.Color
-        TheCol = System.Drawing.Color.FromArgb(TVCol.a * 255, TVCol.r * 255, TVCol.g * 255, TVCol.b * 255)
-        Return TheCol
+        Return System.Drawing.Color.FromArgb(TVCol.a * 255, TVCol.r * 255, TVCol.g * 255, TVCol.b * 255)
     End Function
 
     ''' <summary>
@@ -34,14 +32,14 @@ Public Module meh
     ''' </summary>
     Function StripString(ByVal InputString As String, ByVal Character As String) As String
         Dim InstrValue As Integer
-        Dim StryString As String
+        Dim FirstChar As String
 
         StripString = InputString
-        StryString = Left$(Character, 1)
-        InstrValue = InStr(1, StripString, StryString)
+        FirstChar = Left$(Character, 1)
+        InstrValue = InStr(1, StripString, FirstChar)
         Do While InstrValue <> 0
             StripString = Mid$(StripString, 1, InstrValue - 1) & Mid$(StripString, InstrValue + 1)
-            InstrValue = InStr(1, StripString, StryString)
+            InstrValue = InStr(1, StripString, FirstChar)
         Loop
     End Function
 
