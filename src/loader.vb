@@ -16,38 +16,38 @@ Module Loader
         Try
             'Go do the texture comp
 
-            Dim startd As Boolean
-            Dim spart As Boolean
+            Dim inStartData As Boolean
+            Dim inSoundData As Boolean
             LoadedPic = TextureFactory.LoadTexture(file)
             FileName = file
             Dim startdata As String = ""
-            Dim Sfile As String = ""
+            Dim soundText As String = ""
             If System.IO.File.Exists(FileName) = True Then
-                Dim encoding__1 As Encoding = Encoding.GetEncoding("windows-1252")
+                Dim windows1252 As Encoding = Encoding.GetEncoding("windows-1252")
                 Dim fs As New FileStream(FileName, FileMode.Open)
-                Dim sr As New StreamReader(fs, encoding__1)
+                Dim sr As New StreamReader(fs, windows1252)
                 While sr.Peek() >= 0
-                    Dim lines As String = sr.ReadLine
-                    If startd = False Then
+                    Dim line As String = sr.ReadLine
+                    If inStartData = False Then
                         ' The same file was just loaded as a texture. Its design text starts after
                         ' a line beginning with StartData, and that marker line itself is not
                         ' kept.
-                        If lines.StartsWith("StartData") Then
-                            startd = True
-                            spart = False
+                        If line.StartsWith("StartData") Then
+                            inStartData = True
+                            inSoundData = False
                         End If
                     Else
-                        startdata &= lines & vbNewLine
+                        startdata &= line & vbNewLine
                     End If
                     ' startdata keeps collecting after SoundData, so the sound lines also land in
                     ' the last "~" field. Reaching StartData stops sound collection until another
                     ' SoundData line appears.
-                    If spart = False Then
-                        If lines.StartsWith("SoundData") Then
-                            spart = True
+                    If inSoundData = False Then
+                        If line.StartsWith("SoundData") Then
+                            inSoundData = True
                         End If
                     Else
-                        Sfile &= lines & vbNewLine
+                        soundText &= line & vbNewLine
                     End If
                 End While
 
@@ -77,7 +77,7 @@ Module Loader
                     storeAnimations(filedata(4))
 
 
-                    LoadSound(Sfile)
+                    LoadSound(soundText)
 
                     ' So set the moster scale
                     If filedata.Length > 6 Then
@@ -135,30 +135,30 @@ Module Loader
         End Try
     End Sub
     Public Sub Import(ByVal file As String)
-        Dim startd As Boolean
-        Dim spart As Boolean
+        Dim inStartData As Boolean
+        Dim inSoundData As Boolean
         Dim startdata As String = ""
-        Dim Sfile As String = ""
+        Dim soundText As String = ""
         If System.IO.File.Exists(file) = True Then
-            Dim encoding__1 As Encoding = Encoding.GetEncoding("windows-1252")
+            Dim windows1252 As Encoding = Encoding.GetEncoding("windows-1252")
             Dim fs As New FileStream(file, FileMode.Open)
-            Dim sr As New StreamReader(fs, encoding__1)
+            Dim sr As New StreamReader(fs, windows1252)
             While sr.Peek() >= 0
-                Dim lines As String = sr.ReadLine
-                If startd = False Then
-                    If lines.StartsWith("StartData") Then
-                        startd = True
-                        spart = False
+                Dim line As String = sr.ReadLine
+                If inStartData = False Then
+                    If line.StartsWith("StartData") Then
+                        inStartData = True
+                        inSoundData = False
                     End If
                 Else
-                    startdata &= lines & vbNewLine
+                    startdata &= line & vbNewLine
                 End If
-                If spart = False Then
-                    If lines.StartsWith("SoundData") Then
-                        spart = True
+                If inSoundData = False Then
+                    If line.StartsWith("SoundData") Then
+                        inSoundData = True
                     End If
                 Else
-                    Sfile &= lines & vbNewLine
+                    soundText &= line & vbNewLine
                 End If
             End While
 
@@ -598,7 +598,7 @@ Module Loader
 
     End Sub
     Public Sub LoadSound(ByVal Soundstr As String)
-        ' Sfile is empty when the file had no SoundData line. Empty text does not start with
+        ' soundText is empty when the file had no SoundData line. Empty text does not start with
         ' "none", so it still goes to stringtosound.
         If Soundstr.StartsWith("none") = False Then 'It has at least a name
             Sound.stringtosound(Soundstr)
