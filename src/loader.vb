@@ -178,38 +178,38 @@ Module Loader
         SyncLock monsterstuff.Objects
 
 
-            Dim dofile As StringReader = New StringReader(filestr)
+            Dim reader As StringReader = New StringReader(filestr)
 
 
             Dim filetype As String
 
             'What Type of file? Or skip it...
-            dofile.ReadLine()
+            reader.ReadLine()
             ' The first line was skipped; this one is the part count, and Val turns a bad count
             ' into 0 parts.
-            Dim objectcount As Integer = Fix(Val(dofile.ReadLine))
+            Dim objectcount As Integer = Fix(Val(reader.ReadLine))
             Dim objectc As Integer
-            Dim gtx, parents As Integer
+            Dim partKey, parentKey As Integer
             Dim tmp As String
             Dim pos As TV_3DVECTOR
-            Dim lll As TV_3DQUATERNION
+            Dim quat As TV_3DQUATERNION
             Dim sca As TV_3DVECTOR
             ' Each part record is a fixed run of lines: key, parent, actor file, colours, texture,
             ' position, rotation, scale, bone count and bones. Reads must stay in this order.
             For objectc = 1 To objectcount
                 'Get the stuff and parent #
                 'Import it, set it and connect it.
-                gtx = Fix(Val(dofile.ReadLine()))
-                parents = Fix(Val(dofile.ReadLine))
-                Dim astuff As New things(gtx)
-                tmp = dofile.ReadLine
+                partKey = Fix(Val(reader.ReadLine()))
+                parentKey = Fix(Val(reader.ReadLine))
+                Dim astuff As New things(partKey)
+                tmp = reader.ReadLine
                 astuff.ActorCreate(AppPath & "\TVA\" & tmp)
                 astuff.filename = tmp
                 'get the materials
-                Dim mats() As String
-                Dim make, teamstr, ddsstring As String
-                teamstr = dofile.ReadLine
-                ddsstring = dofile.ReadLine
+                Dim fields() As String
+                Dim line, teamstr, ddsstring As String
+                teamstr = reader.ReadLine
+                ddsstring = reader.ReadLine
                 Dim alight As Integer
                 seltexture = TextureFactory.LoadTexture(AppPath & "\DDS\" & ddsstring, ddsstring)
                 ' A texture that did not register under its name falls back to blanktexture.
@@ -232,59 +232,59 @@ Module Loader
                             astuff.isskin = False
                     End Select
                 End If
-                mats = slice(0).Split(":"c)
+                fields = slice(0).Split(":"c)
                 ' Colours go through CSng, which follows the current culture, while positions use
                 ' Val, which always reads "." as the decimal point.
-                MFact.SetDiffuse(alight, CSng(mats(0)), (mats(1)), (mats(2)), (mats(3)))
+                MFact.SetDiffuse(alight, CSng(fields(0)), (fields(1)), (fields(2)), (fields(3)))
                 MFact.SetSpecular(alight, 0, 0, 0)
-                mats = slice(1).Split(":"c)
-                MFact.SetEmissive(alight, CSng(mats(0)), CSng(mats(1)), CSng(mats(2)), CSng(mats(3)))
+                fields = slice(1).Split(":"c)
+                MFact.SetEmissive(alight, CSng(fields(0)), CSng(fields(1)), CSng(fields(2)), CSng(fields(3)))
                 astuff.myMaterial = alight
                 'get position
-                make = dofile.ReadLine
-                mats = make.Split(":"c)
-                pos = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
+                line = reader.ReadLine
+                fields = line.Split(":"c)
+                pos = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
                 astuff.Position = pos
 
                 'get quaternion
-                tmp = dofile.ReadLine
-                Dim namestr() As String = tmp.Split(":"c)
-                lll = New TV_3DQUATERNION(Val(namestr(0)), Val(namestr(1)), Val(namestr(2)), Val(namestr(3)))
+                tmp = reader.ReadLine
+                Dim quatFields() As String = tmp.Split(":"c)
+                quat = New TV_3DQUATERNION(Val(quatFields(0)), Val(quatFields(1)), Val(quatFields(2)), Val(quatFields(3)))
                 ' Saved components are rounded text, so normalizing restores unit length before
                 ' the rotation is applied.
-                tvMath.TVQuaternionNormalize(lll, lll)
-                astuff.Quaternion = lll
+                tvMath.TVQuaternionNormalize(quat, quat)
+                astuff.Quaternion = quat
 
                 'get scale
-                make = dofile.ReadLine
-                mats = make.Split(":"c)
-                sca = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
+                line = reader.ReadLine
+                fields = line.Split(":"c)
+                sca = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
                 astuff.A.SetScale(sca.x, sca.y, sca.z)
-                Dim bonecount As Integer = Val(dofile.ReadLine)
+                Dim bonecount As Integer = Val(reader.ReadLine)
                 Dim boneindex As Integer
                 Dim name As String
                 If bonecount >= 1 Then
                     For boneindex = 1 To bonecount
-                        name = dofile.ReadLine
+                        name = reader.ReadLine
                         ' Bones are matched by name on the loaded actor, so ids follow the actor
                         ' file rather than the order in the save.
                         Dim bid As Integer = astuff.A.GetBoneID(name)
-                        make = dofile.ReadLine
-                        mats = make.Split(":"c)
-                        pos = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
+                        line = reader.ReadLine
+                        fields = line.Split(":"c)
+                        pos = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
                         astuff(bid) = pos
 
                         'get quaternion
-                        tmp = dofile.ReadLine
-                        namestr = tmp.Split(":"c)
-                        lll = New TV_3DQUATERNION(Val(namestr(0)), Val(namestr(1)), Val(namestr(2)), Val(namestr(3)))
-                        tvMath.TVQuaternionNormalize(lll, lll)
-                        astuff.bonequat(bid) = lll
+                        tmp = reader.ReadLine
+                        quatFields = tmp.Split(":"c)
+                        quat = New TV_3DQUATERNION(Val(quatFields(0)), Val(quatFields(1)), Val(quatFields(2)), Val(quatFields(3)))
+                        tvMath.TVQuaternionNormalize(quat, quat)
+                        astuff.bonequat(bid) = quat
 
                         'get scale
-                        make = dofile.ReadLine
-                        mats = make.Split(":"c)
-                        sca = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
+                        line = reader.ReadLine
+                        fields = line.Split(":"c)
+                        sca = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
                         astuff.bonescale(bid) = sca
                     Next
                 End If
@@ -293,12 +293,12 @@ Module Loader
                 ' The base is stored before the parent is set, and the connect pass below calls
                 ' restoreBase to return to it after attaching.
                 astuff.setbase()
-                astuff.Parent = parents
+                astuff.Parent = parentKey
                 Base()
             Next 'stuff
             ' Assigning the line to an Integer throws on a blank or non-numeric line, unlike the
             ' Val reads around it.
-            objectc = dofile.ReadLine
+            objectc = reader.ReadLine
             'Now the emitter part
             'Since readname is just teh part id, read it too.
             Dim parent As Integer
@@ -307,31 +307,31 @@ Module Loader
             ' The upper bound is evaluated once before the first pass, so using objectc as both
             ' counter and limit still runs once per emitter.
             For objectc = 1 To objectc
-                Dim mats() As String
-                Dim make As String
-                parent = Val(dofile.ReadLine)
-                emit = New Emit(dofile.ReadLine)
+                Dim fields() As String
+                Dim line As String
+                parent = Val(reader.ReadLine)
+                emit = New Emit(reader.ReadLine)
 
 
                 'get position
-                make = dofile.ReadLine
-                mats = make.Split(":"c)
-                pos = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
+                line = reader.ReadLine
+                fields = line.Split(":"c)
+                pos = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
                 emit.Position = pos
 
                 'get quaternion
-                tmp = dofile.ReadLine
-                Dim namestr() As String = tmp.Split(":"c)
-                lll = New TV_3DQUATERNION(Val(namestr(0)), Val(namestr(1)), Val(namestr(2)), Val(namestr(3)))
-                tvMath.TVQuaternionNormalize(lll, lll)
-                emit.Quaternion = lll
+                tmp = reader.ReadLine
+                Dim quatFields() As String = tmp.Split(":"c)
+                quat = New TV_3DQUATERNION(Val(quatFields(0)), Val(quatFields(1)), Val(quatFields(2)), Val(quatFields(3)))
+                tvMath.TVQuaternionNormalize(quat, quat)
+                emit.Quaternion = quat
 
                 'get scale
-                make = dofile.ReadLine
+                line = reader.ReadLine
                 ' This line must still be read so the next emitter record starts at its parent
                 ' line.
-                mats = make.Split(":"c)
-                sca = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
+                fields = line.Split(":"c)
+                sca = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
 
 
                 'So what is the place where the object is to arrive
@@ -354,16 +354,16 @@ Module Loader
             ' Every emitter in the table is reattached and restored, not just the ones read from
             ' this text. An emitter whose parent key is missing is still restored, but stays
             ' unattached.
-            For Each part As KeyValuePair(Of Integer, Emit) In Effectparticles.Particles
-                If monsterstuff.Objects.ContainsKey(part.Value.Parent) Then
-                    part.Value.ConnectTo(monsterstuff.Objects(part.Value.Parent))
+            For Each particle As KeyValuePair(Of Integer, Emit) In Effectparticles.Particles
+                If monsterstuff.Objects.ContainsKey(particle.Value.Parent) Then
+                    particle.Value.ConnectTo(monsterstuff.Objects(particle.Value.Parent))
                 End If
-                part.Value.RestoreBase()
-                part.Value.emesh.Update()
+                particle.Value.RestoreBase()
+                particle.Value.emesh.Update()
                 Base()
             Next
 
-            dofile.Close()
+            reader.Close()
         End SyncLock
         dohistory = False
 
@@ -373,48 +373,48 @@ Module Loader
     Public Sub ImportObject(ByVal filestr As String)
         ' This is taken before the lock and added to every imported key, so imported parts get
         ' keys after the existing count instead of reusing the file's own numbers.
-        Dim whatcount As Integer = monsterstuff.wobjectcount
-        Dim whatparticles As Integer = Effectparticles.ParticleCount
+        Dim keyOffset As Integer = monsterstuff.wobjectcount
+        Dim oldParticleCount As Integer = Effectparticles.ParticleCount
         SyncLock monsterstuff.Objects
 
 
-            Dim dofile As StringReader = New StringReader(filestr)
+            Dim reader As StringReader = New StringReader(filestr)
 
 
             Dim filetype As String
 
             'What Type of file? Or skip it...
-            dofile.ReadLine()
-            Dim objectcount As Integer = Fix(Val(dofile.ReadLine))
+            reader.ReadLine()
+            Dim objectcount As Integer = Fix(Val(reader.ReadLine))
             Dim objectc As Integer
-            Dim gtx, parents As Integer
+            Dim partKey, parentKey As Integer
             Dim tmp As String
             Dim pos As TV_3DVECTOR
-            Dim lll As TV_3DQUATERNION
+            Dim quat As TV_3DQUATERNION
             Dim sca As TV_3DVECTOR
             For objectc = 1 To objectcount
                 'Get the stuff and parent #
                 'Import it, set it and connect it.
                 ' VB's + with a string and a number adds numerically, so an id line "3" with
-                ' whatcount 12 gives key 15. A non-numeric id line throws here instead of reading
+                ' keyOffset 12 gives key 15. A non-numeric id line throws here instead of reading
                 ' as 0.
-                gtx = Fix(Val(dofile.ReadLine() + whatcount))
-                parents = Fix(Val(dofile.ReadLine))
+                partKey = Fix(Val(reader.ReadLine() + keyOffset))
+                parentKey = Fix(Val(reader.ReadLine))
                 ' Parent 0 marks a root part and must stay 0. Other parents get the same offset as
-                ' the keys, so file parent 1 becomes 13 when whatcount is 12.
-                If parents <> 0 Then
-                    parents = parents + whatcount
+                ' the keys, so file parent 1 becomes 13 when keyOffset is 12.
+                If parentKey <> 0 Then
+                    parentKey = parentKey + keyOffset
                 End If
 
-                Dim astuff As New things(gtx)
-                tmp = dofile.ReadLine
+                Dim astuff As New things(partKey)
+                tmp = reader.ReadLine
                 astuff.ActorCreate(AppPath & "\TVA\" & tmp)
                 astuff.filename = tmp
                 'get the materials
-                Dim mats() As String
-                Dim make, teamstr, ddsstring As String
-                teamstr = dofile.ReadLine
-                ddsstring = dofile.ReadLine
+                Dim fields() As String
+                Dim line, teamstr, ddsstring As String
+                teamstr = reader.ReadLine
+                ddsstring = reader.ReadLine
                 Dim alight As Integer
                 seltexture = TextureFactory.LoadTexture(AppPath & "\DDS\" & ddsstring, ddsstring, -1, -1)
                 If TextureFactory.TextureExists(ddsstring) Then
@@ -436,89 +436,89 @@ Module Loader
                             astuff.isskin = False
                     End Select
                 End If
-                mats = slice(0).Split(":"c)
-                MFact.SetDiffuse(alight, CSng(mats(0)), (mats(1)), (mats(2)), (mats(3)))
-                mats = slice(1).Split(":"c)
-                MFact.SetEmissive(alight, CSng(mats(0)), CSng(mats(1)), CSng(mats(2)), CSng(mats(3)))
+                fields = slice(0).Split(":"c)
+                MFact.SetDiffuse(alight, CSng(fields(0)), (fields(1)), (fields(2)), (fields(3)))
+                fields = slice(1).Split(":"c)
+                MFact.SetEmissive(alight, CSng(fields(0)), CSng(fields(1)), CSng(fields(2)), CSng(fields(3)))
                 astuff.myMaterial = alight
                 'get position
-                make = dofile.ReadLine
-                mats = make.Split(":"c)
-                pos = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
+                line = reader.ReadLine
+                fields = line.Split(":"c)
+                pos = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
                 astuff.Position = pos
 
                 'get quaternion
-                tmp = dofile.ReadLine
-                Dim namestr() As String = tmp.Split(":"c)
-                lll = New TV_3DQUATERNION(Val(namestr(0)), Val(namestr(1)), Val(namestr(2)), Val(namestr(3)))
-                astuff.Quaternion = lll
+                tmp = reader.ReadLine
+                Dim quatFields() As String = tmp.Split(":"c)
+                quat = New TV_3DQUATERNION(Val(quatFields(0)), Val(quatFields(1)), Val(quatFields(2)), Val(quatFields(3)))
+                astuff.Quaternion = quat
 
                 'get scale
-                make = dofile.ReadLine
-                mats = make.Split(":"c)
-                sca = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
+                line = reader.ReadLine
+                fields = line.Split(":"c)
+                sca = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
                 astuff.A.SetScale(sca.x, sca.y, sca.z)
-                Dim bonecount As Integer = Val(dofile.ReadLine)
+                Dim bonecount As Integer = Val(reader.ReadLine)
                 Dim boneindex As Integer
                 Dim name As String
                 If bonecount >= 1 Then
                     For boneindex = 1 To bonecount
-                        name = dofile.ReadLine
+                        name = reader.ReadLine
                         Dim bid As Integer = astuff.A.GetBoneID(name)
-                        make = dofile.ReadLine
-                        mats = make.Split(":"c)
-                        pos = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
+                        line = reader.ReadLine
+                        fields = line.Split(":"c)
+                        pos = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
                         astuff(bid) = pos
 
                         'get quaternion
-                        tmp = dofile.ReadLine
-                        namestr = tmp.Split(":"c)
-                        lll = New TV_3DQUATERNION(Val(namestr(0)), Val(namestr(1)), Val(namestr(2)), Val(namestr(3)))
-                        astuff.bonequat(bid) = lll
+                        tmp = reader.ReadLine
+                        quatFields = tmp.Split(":"c)
+                        quat = New TV_3DQUATERNION(Val(quatFields(0)), Val(quatFields(1)), Val(quatFields(2)), Val(quatFields(3)))
+                        astuff.bonequat(bid) = quat
 
                         'get scale
-                        make = dofile.ReadLine
-                        mats = make.Split(":"c)
-                        sca = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
+                        line = reader.ReadLine
+                        fields = line.Split(":"c)
+                        sca = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
                         astuff.bonescale(bid) = sca
                     Next
                 End If
 
 
                 astuff.setbase()
-                astuff.Parent = parents
+                astuff.Parent = parentKey
                 Base()
             Next 'stuff
-            objectc = dofile.ReadLine
+            objectc = reader.ReadLine
             'Now the emitter part
             'Since readname is just teh part id, read it too.
             Dim parent As Integer
             Dim partid As Integer
             Dim emit As Emit
             For objectc = 1 To objectc
-                Dim mats() As String
-                Dim make As String
-                parent = Val(dofile.ReadLine)
-                If parent <> 0 Then parent = parent + whatcount
-                emit = New Emit(dofile.ReadLine)
+                Dim fields() As String
+                Dim line As String
+                parent = Val(reader.ReadLine)
+                If parent <> 0 Then parent = parent + keyOffset
+                emit = New Emit(reader.ReadLine)
 
 
                 'get position
-                make = dofile.ReadLine
-                mats = make.Split(":"c)
-                pos = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
+                line = reader.ReadLine
+                fields = line.Split(":"c)
+                pos = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
                 emit.Position = pos
 
                 'get quaternion
-                tmp = dofile.ReadLine
-                Dim namestr() As String = tmp.Split(":"c)
-                lll = New TV_3DQUATERNION(Val(namestr(0)), Val(namestr(1)), Val(namestr(2)), Val(namestr(3)))
-                emit.Quaternion = lll
+                tmp = reader.ReadLine
+                Dim quatFields() As String = tmp.Split(":"c)
+                quat = New TV_3DQUATERNION(Val(quatFields(0)), Val(quatFields(1)), Val(quatFields(2)), Val(quatFields(3)))
+                emit.Quaternion = quat
 
                 'get scale
-                make = dofile.ReadLine
-                mats = make.Split(":"c)
-                sca = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
+                line = reader.ReadLine
+                fields = line.Split(":"c)
+                sca = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
 
 
                 'So what is the place where the object is to arrive
@@ -531,22 +531,22 @@ Module Loader
             ' Only the parts and emitters read here are attached and put back at their base; the
             ' ones already there stay where they are.
             For Each obj As KeyValuePair(Of Integer, things) In monsterstuff.Objects
-                If obj.Key > whatcount And obj.Value.Parent <> 0 And monsterstuff.Objects.ContainsKey(obj.Value.Parent) Then
+                If obj.Key > keyOffset And obj.Value.Parent <> 0 And monsterstuff.Objects.ContainsKey(obj.Value.Parent) Then
                     obj.Value.ConnectTo(monsterstuff.Objects(obj.Value.Parent))
                     obj.Value.restoreBase()
                 End If
             Next
 
-            For Each part As KeyValuePair(Of Integer, Emit) In Effectparticles.Particles
-                If part.Key <= whatparticles Then Continue For
-                If monsterstuff.Objects.ContainsKey(part.Value.Parent) Then
-                    part.Value.ConnectTo(monsterstuff.Objects(part.Value.Parent))
+            For Each particle As KeyValuePair(Of Integer, Emit) In Effectparticles.Particles
+                If particle.Key <= oldParticleCount Then Continue For
+                If monsterstuff.Objects.ContainsKey(particle.Value.Parent) Then
+                    particle.Value.ConnectTo(monsterstuff.Objects(particle.Value.Parent))
                 End If
-                part.Value.RestoreBase()
-                part.Value.emesh.Update()
+                particle.Value.RestoreBase()
+                particle.Value.emesh.Update()
             Next
 
-            dofile.Close()
+            reader.Close()
         End SyncLock
         dohistory = True
         MakeChange()
