@@ -555,29 +555,29 @@ Module Loader
         SyncLock monsterstuff.Objects
             ' Keys are copied into a list first, so the table is not being enumerated while
             ' destroy runs.
-            Dim groundbase As New List(Of Integer)
+            Dim keys As New List(Of Integer)
             'add the objects to the list
             For Each obj As KeyValuePair(Of Integer, things) In monsterstuff.Objects
                 ' Only parts with no children get destroy called, and the table is then cleared
                 ' for all of them.
                 If obj.Value.Children.Count = 0 Then
-                    groundbase.Add(obj.Key)
+                    keys.Add(obj.Key)
                 End If
             Next
             'remove
-            For Each p As Integer In groundbase
+            For Each p As Integer In keys
                 monsterstuff.Objects(p).destroy()
             Next
 
             monsterstuff.Objects.Clear()
 
             'do the particles
-            groundbase.Clear()
+            keys.Clear()
             For Each obj As KeyValuePair(Of Integer, Emit) In Effectparticles.Particles
-                groundbase.Add(obj.Key)
+                keys.Add(obj.Key)
             Next
             'destroy
-            For Each p As Integer In groundbase
+            For Each p As Integer In keys
                 ' Particles are destroyed here but not removed from Effectparticles.Particles.
                 Effectparticles.Particles(p).Destroy()
             Next
