@@ -59,175 +59,175 @@ Module savenload
     ''' that depends on FileType.
     ''' </summary>
     Function SaveString() As String
-        Dim bob As String
-        bob = vbCrLf + "StartData" + vbCrLf
+        Dim saveText As String
+        saveText = vbCrLf + "StartData" + vbCrLf
 
         Loader.ObjectName = MakerDisplay.TextBox1.Text
         Loader.Creator = MakerDisplay.TextBox2.Text
 
         ' The header fields are split by "~", so a "~" typed into either text box shifts the
         ' fields after it.
-        bob = bob + Loader.ObjectName + "~" + Loader.Creator + "~" + Loader.FileType + "~" + vbCrLf
+        saveText = saveText + Loader.ObjectName + "~" + Loader.Creator + "~" + Loader.FileType + "~" + vbCrLf
 
         ' This count covers the parts from both passes below, not just the opaque ones.
-        bob = bob + monsterstuff.Objects.Count.ToString + vbCrLf
+        saveText = saveText + monsterstuff.Objects.Count.ToString + vbCrLf
 
-        Dim saveing As Boolean
+        Dim coloursOnly As Boolean
 
         ' Only Monster files pass True to savemat.
         If Loader.FileType = "Monster" Then
-            saveing = True
+            coloursOnly = True
         End If
 
-        Dim Hatstx As New List(Of things)
+        Dim laterParts As New List(Of things)
 
         Dim pos As MTV3D65.TV_3DVECTOR
         Dim quat As MTV3D65.TV_3DQUATERNION
         Dim sca As MTV3D65.TV_3DVECTOR
-        Dim bonecount, otherbonecount As Integer
-        Dim Trans As String
-        Dim otherbone As String
-        Dim realate As MTV3D65.TV_TEXTURE
+        Dim bonecount, namedBoneCount As Integer
+        Dim textureName As String
+        Dim boneName As String
+        Dim texInfo As MTV3D65.TV_TEXTURE
 
-        For Each temp As KeyValuePair(Of Integer, things) In monsterstuff.Objects
+        For Each part As KeyValuePair(Of Integer, things) In monsterstuff.Objects
 
             Dim alph As Single
-            alph = TVcore.MFact.GetOpacity(temp.Value.A.GetMaterial(0))
+            alph = TVcore.MFact.GetOpacity(part.Value.A.GetMaterial(0))
 
-            Dim ish As Boolean
-            ish = False
+            Dim isParticleTexture As Boolean
+            isParticleTexture = False
 
-            realate = TVcore.TextureFactory.GetTextureInfo(temp.Value.Texture)
-            Trans = realate.Name
+            texInfo = TVcore.TextureFactory.GetTextureInfo(part.Value.Texture)
+            textureName = texInfo.Name
 
-            If Trans.Contains("particles\") Then
-                ish = True
+            If textureName.Contains("particles\") Then
+                isParticleTexture = True
             End If
             ' Opacity must be exactly 1.0 and the texture path must not contain "particles\".
             ' Every other part is held back and written after all of these.
-            If alph = 1.0 And ish = False Then
-                bob = bob + temp.Value.index.ToString + vbCrLf
-                bob = bob + temp.Value.Parent.ToString + vbCrLf
+            If alph = 1.0 And isParticleTexture = False Then
+                saveText = saveText + part.Value.index.ToString + vbCrLf
+                saveText = saveText + part.Value.Parent.ToString + vbCrLf
 
-                bob = bob + temp.Value.filename + vbCrLf
+                saveText = saveText + part.Value.filename + vbCrLf
 
-                bob = bob + temp.Value.savemat(saveing) + vbCrLf
+                saveText = saveText + part.Value.savemat(coloursOnly) + vbCrLf
 
-                realate = TVcore.TextureFactory.GetTextureInfo(temp.Value.Texture)
+                texInfo = TVcore.TextureFactory.GetTextureInfo(part.Value.Texture)
 
-                bob = bob + realate.Name + vbCrLf
+                saveText = saveText + texInfo.Name + vbCrLf
 
-                pos = Animation.ptrim(temp.Value.Position)
-                quat = Animation.qtrim(temp.Value.Quaternion)
+                pos = Animation.ptrim(part.Value.Position)
+                quat = Animation.qtrim(part.Value.Quaternion)
                 TVcore.tvMath.TVQuaternionNormalize(quat, quat)
 
-                sca = Animation.ptrim(temp.Value.A.GetScale) ' get object scale
+                sca = Animation.ptrim(part.Value.A.GetScale) ' get object scale
 
                 ' Str always uses "." as the decimal point and puts a leading space before
                 ' non-negative numbers, for example Str(1.5) gives " 1.5" and Str(-2) gives "-2".
-                bob = bob + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
-                bob = bob + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
-                bob = bob + Str(sca.x) + ":" + Str(sca.y) + ":" + Str(sca.z) + vbCrLf
+                saveText = saveText + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
+                saveText = saveText + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
+                saveText = saveText + Str(sca.x) + ":" + Str(sca.y) + ":" + Str(sca.z) + vbCrLf
 
                 ' Bone 0 is skipped. With 4 bones this visits 1 to 3, and with 0 or 1 bones
                 ' neither loop runs.
-                bonecount = temp.Value.A.GetBoneCount - 1 ' must be better way?
-                otherbonecount = 0
+                bonecount = part.Value.A.GetBoneCount - 1 ' must be better way?
+                namedBoneCount = 0
                 ' The bone count line comes before the bone entries, so this loop and the next
                 ' must use the same "Bone" prefix test.
-                For zy As Integer = 1 To bonecount
-                    otherbone = temp.Value.A.GetBoneName(zy)
-                    If otherbone.StartsWith("Bone") Then otherbonecount = otherbonecount + 1
+                For boneIndex As Integer = 1 To bonecount
+                    boneName = part.Value.A.GetBoneName(boneIndex)
+                    If boneName.StartsWith("Bone") Then namedBoneCount = namedBoneCount + 1
 
                 Next
-                bob = bob + Str(otherbonecount) + vbCrLf
+                saveText = saveText + Str(namedBoneCount) + vbCrLf
 
-                For zy As Integer = 1 To bonecount
+                For boneIndex As Integer = 1 To bonecount
 
-                    otherbone = temp.Value.A.GetBoneName(zy)
-                    If otherbone.StartsWith("Bone") Then
-                        bob = bob + otherbone + vbCrLf
+                    boneName = part.Value.A.GetBoneName(boneIndex)
+                    If boneName.StartsWith("Bone") Then
+                        saveText = saveText + boneName + vbCrLf
 
-                        pos = Animation.ptrim(temp.Value.boneposition(zy))
-                        quat = Animation.qtrim(temp.Value.bonequat(zy))
+                        pos = Animation.ptrim(part.Value.boneposition(boneIndex))
+                        quat = Animation.qtrim(part.Value.bonequat(boneIndex))
                         TVcore.tvMath.TVQuaternionNormalize(quat, quat)
 
-                        sca = Animation.ptrim(temp.Value.bonescale(zy)) ' get object scale
+                        sca = Animation.ptrim(part.Value.bonescale(boneIndex)) ' get object scale
 
-                        bob = bob + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
-                        bob = bob + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
-                        bob = bob + Str(sca.x) + ":" + Str(sca.y) + ":" + Str(sca.z) + vbCrLf
+                        saveText = saveText + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
+                        saveText = saveText + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
+                        saveText = saveText + Str(sca.x) + ":" + Str(sca.y) + ":" + Str(sca.z) + vbCrLf
 
                     End If
                 Next
 
             Else
 
-                Hatstx.Add(temp.Value)
+                laterParts.Add(part.Value)
 
             End If
         Next
 
         ' Second pass, using the same record layout as the opaque parts.
-        For Each temp As things In Hatstx
+        For Each part As things In laterParts
 
-            bob = bob + temp.index.ToString + vbCrLf
-            bob = bob + temp.Parent.ToString + vbCrLf
+            saveText = saveText + part.index.ToString + vbCrLf
+            saveText = saveText + part.Parent.ToString + vbCrLf
 
-            bob = bob + temp.filename + vbCrLf
-            bob = bob + temp.savemat(saveing) + vbCrLf
+            saveText = saveText + part.filename + vbCrLf
+            saveText = saveText + part.savemat(coloursOnly) + vbCrLf
 
-            realate = TVcore.TextureFactory.GetTextureInfo(temp.Texture)
-            Trans = realate.Name
-            bob = bob + Trans + vbCrLf
+            texInfo = TVcore.TextureFactory.GetTextureInfo(part.Texture)
+            textureName = texInfo.Name
+            saveText = saveText + textureName + vbCrLf
 
-            pos = Animation.ptrim(temp.Position)
-            quat = Animation.qtrim(temp.Quaternion)
+            pos = Animation.ptrim(part.Position)
+            quat = Animation.qtrim(part.Quaternion)
             TVcore.tvMath.TVQuaternionNormalize(quat, quat)
 
-            sca = Animation.ptrim(temp.A.GetScale) ' get object scale
+            sca = Animation.ptrim(part.A.GetScale) ' get object scale
 
-            bob = bob + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
-            bob = bob + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
-            bob = bob + Str(sca.x) + ":" + Str(sca.y) + ":" + Str(sca.z) + vbCrLf
+            saveText = saveText + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
+            saveText = saveText + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
+            saveText = saveText + Str(sca.x) + ":" + Str(sca.y) + ":" + Str(sca.z) + vbCrLf
 
-            bonecount = temp.A.GetBoneCount - 1 ' must be better way?
-            otherbonecount = 0
-            For zy As Integer = 1 To bonecount
-                otherbone = temp.A.GetBoneName(zy)
-                If otherbone.StartsWith("Bone") Then otherbonecount = otherbonecount + 1
+            bonecount = part.A.GetBoneCount - 1 ' must be better way?
+            namedBoneCount = 0
+            For boneIndex As Integer = 1 To bonecount
+                boneName = part.A.GetBoneName(boneIndex)
+                If boneName.StartsWith("Bone") Then namedBoneCount = namedBoneCount + 1
 
             Next
-            bob = bob + Str(otherbonecount) + vbCrLf
+            saveText = saveText + Str(namedBoneCount) + vbCrLf
 
-            For zy As Integer = 1 To bonecount
+            For boneIndex As Integer = 1 To bonecount
 
-                otherbone = temp.A.GetBoneName(zy)
-                If otherbone.StartsWith("Bone") Then
-                    bob = bob + otherbone + vbCrLf
+                boneName = part.A.GetBoneName(boneIndex)
+                If boneName.StartsWith("Bone") Then
+                    saveText = saveText + boneName + vbCrLf
 
-                    pos = Animation.ptrim(temp.boneposition(zy))
-                    quat = Animation.qtrim(temp.bonequat(zy))
+                    pos = Animation.ptrim(part.boneposition(boneIndex))
+                    quat = Animation.qtrim(part.bonequat(boneIndex))
                     TVcore.tvMath.TVQuaternionNormalize(quat, quat)
 
-                    sca = Animation.ptrim(temp.bonescale(zy)) ' get object scale
+                    sca = Animation.ptrim(part.bonescale(boneIndex)) ' get object scale
 
-                    bob = bob + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
-                    bob = bob + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
-                    bob = bob + Str(sca.x) + ":" + Str(sca.y) + ":" + Str(sca.z) + vbCrLf
+                    saveText = saveText + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
+                    saveText = saveText + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
+                    saveText = saveText + Str(sca.x) + ":" + Str(sca.y) + ":" + Str(sca.z) + vbCrLf
 
                 End If
             Next
         Next
 
-        bob = bob + Effectparticles.Particles.Count.ToString + vbCrLf
+        saveText = saveText + Effectparticles.Particles.Count.ToString + vbCrLf
 
         For Each particle As KeyValuePair(Of Integer, Emit) In Effectparticles.Particles
 
-            bob = bob + CStr(particle.Value.Parent) + vbCrLf
+            saveText = saveText + CStr(particle.Value.Parent) + vbCrLf
 
 
-            bob = bob + particle.Value.saveemmiter + vbCrLf
+            saveText = saveText + particle.Value.saveemmiter + vbCrLf
 
             pos = Animation.ptrim(particle.Value.Position)
             quat = Animation.qtrim(particle.Value.Quaternion)
@@ -235,15 +235,15 @@ Module savenload
 
             sca = Animation.ptrim(particle.Value.emesh.GetScale) ' get object scale
 
-            bob = bob + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
-            bob = bob + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
+            saveText = saveText + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
+            saveText = saveText + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
             ' The scale line is always 1:1:1, so particle records keep the same three-field scale
             ' line as parts.
-            bob = bob + Str(1) + ":" + Str(1) + ":" + Str(1) + vbCrLf
+            saveText = saveText + Str(1) + ":" + Str(1) + ":" + Str(1) + vbCrLf
         Next
 
         ' This "~" line ends the particle section.
-        bob = bob + "~" + vbCrLf
+        saveText = saveText + "~" + vbCrLf
 
         Dim buildtex As String
         buildtex = ""
@@ -254,36 +254,36 @@ Module savenload
 
             For Each anime As String In Loader.Anis
 
-                bob = bob + anime + vbCrLf + "!" + vbCrLf
+                saveText = saveText + anime + vbCrLf + "!" + vbCrLf
 
             Next
 
-            bob = bob + "~,~" + vbCrLf
+            saveText = saveText + "~,~" + vbCrLf
 
-            bob = bob + Loader.MonsterScale + vbCrLf
+            saveText = saveText + Loader.MonsterScale + vbCrLf
         ElseIf Loader.FileType = "Stuff" OrElse Loader.FileType = "Block" Then
 
-            bob = bob + "~" + Loader.MonsterScale + vbCrLf
+            saveText = saveText + "~" + Loader.MonsterScale + vbCrLf
 
         Else
 
             ' A start digit of 0, 1 or 2 comes from the checked radio button. If none is checked,
             ' only "~" is written, and no line break follows.
-            Dim starta As String
-            starta = ""
+            Dim slotDigit As String
+            slotDigit = ""
             If MakerDisplay.RadioButton1.Checked Then
-                starta = "0"
+                slotDigit = "0"
             ElseIf MakerDisplay.RadioButton2.Checked Then
-                starta = "1"
+                slotDigit = "1"
             ElseIf MakerDisplay.RadioButton3.Checked Then
-                starta = "2"
+                slotDigit = "2"
             End If
 
-            bob = bob + "~" + starta
+            saveText = saveText + "~" + slotDigit
 
         End If
 
-        Return bob
+        Return saveText
 
     End Function
     ''' <summary>
@@ -374,109 +374,109 @@ Module savenload
     ''' </summary>
     Public Function NewSaveString() As String
 
-        Dim bob As String
+        Dim saveText As String
 
-        bob = vbCrLf + "BEGIN!" + vbCrLf
+        saveText = vbCrLf + "BEGIN!" + vbCrLf
 
-        bob = bob + monsterstuff.Objects.Count.ToString + vbCrLf
+        saveText = saveText + monsterstuff.Objects.Count.ToString + vbCrLf
 
-        Dim Hatstx As New List(Of things)
+        Dim laterParts As New List(Of things)
 
         Dim pos As MTV3D65.TV_3DVECTOR
         Dim quat As MTV3D65.TV_3DQUATERNION
         Dim sca As MTV3D65.TV_3DVECTOR
         Dim boneid As Integer
-        Dim Trans As String
-        Dim realate As MTV3D65.TV_TEXTURE
+        Dim textureName As String
+        Dim texInfo As MTV3D65.TV_TEXTURE
 
-        For Each temp As KeyValuePair(Of Integer, things) In monsterstuff.Objects
+        For Each part As KeyValuePair(Of Integer, things) In monsterstuff.Objects
 
             Dim alph As Single
-            alph = TVcore.MFact.GetOpacity(temp.Value.A.GetMaterial(0))
+            alph = TVcore.MFact.GetOpacity(part.Value.A.GetMaterial(0))
 
-            Dim ish As Boolean
-            ish = False
+            Dim isParticleTexture As Boolean
+            isParticleTexture = False
 
-            realate = TVcore.TextureFactory.GetTextureInfo(temp.Value.Texture)
-            Trans = realate.Name
+            texInfo = TVcore.TextureFactory.GetTextureInfo(part.Value.Texture)
+            textureName = texInfo.Name
 
-            If Trans.Contains("particles\") Then
-                ish = True
+            If textureName.Contains("particles\") Then
+                isParticleTexture = True
             End If
-            If alph = 1.0 And ish = False Then
+            If alph = 1.0 And isParticleTexture = False Then
 
-                bob = bob + temp.Value.filename + vbCrLf
-                bob = bob + temp.Value.savemat(False) + vbCrLf
+                saveText = saveText + part.Value.filename + vbCrLf
+                saveText = saveText + part.Value.savemat(False) + vbCrLf
 
-                realate = TVcore.TextureFactory.GetTextureInfo(temp.Value.Texture)
-                Trans = realate.Name
+                texInfo = TVcore.TextureFactory.GetTextureInfo(part.Value.Texture)
+                textureName = texInfo.Name
 
-                bob = bob + Trans + vbCrLf
+                saveText = saveText + textureName + vbCrLf
 
-                pos = Animation.ptrim(temp.Value.Position)
-                quat = Animation.qtrim(temp.Value.Quaternion)
+                pos = Animation.ptrim(part.Value.Position)
+                quat = Animation.qtrim(part.Value.Quaternion)
                 TVcore.tvMath.TVQuaternionNormalize(quat, quat)
 
                 ' The scale written is the bone scale of "Bone02", not the actor scale.
-                boneid = temp.Value.A.GetBoneID("Bone02")
+                boneid = part.Value.A.GetBoneID("Bone02")
 
-                sca = Animation.ptrim(temp.Value.bonescale(boneid)) ' get object scale
+                sca = Animation.ptrim(part.Value.bonescale(boneid)) ' get object scale
 
-                bob = bob + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
-                bob = bob + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
-                bob = bob + Str(sca.x) + ":" + Str(sca.y) + ":" + Str(sca.z) + vbCrLf
+                saveText = saveText + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
+                saveText = saveText + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
+                saveText = saveText + Str(sca.x) + ":" + Str(sca.y) + ":" + Str(sca.z) + vbCrLf
 
             Else
 
-                Hatstx.Add(temp.Value)
+                laterParts.Add(part.Value)
 
             End If
         Next
 
 
-        For Each temp As things In Hatstx
+        For Each part As things In laterParts
 
-            bob = bob + temp.filename + vbCrLf
-            bob = bob + temp.savemat(False) + vbCrLf
+            saveText = saveText + part.filename + vbCrLf
+            saveText = saveText + part.savemat(False) + vbCrLf
 
-            realate = TVcore.TextureFactory.GetTextureInfo(temp.Texture)
-            Trans = realate.Name
-            bob = bob + Trans + vbCrLf
+            texInfo = TVcore.TextureFactory.GetTextureInfo(part.Texture)
+            textureName = texInfo.Name
+            saveText = saveText + textureName + vbCrLf
 
-            pos = Animation.ptrim(temp.Position)
-            quat = Animation.qtrim(temp.Quaternion)
+            pos = Animation.ptrim(part.Position)
+            quat = Animation.qtrim(part.Quaternion)
             TVcore.tvMath.TVQuaternionNormalize(quat, quat)
 
-            boneid = temp.A.GetBoneID("Bone02")
+            boneid = part.A.GetBoneID("Bone02")
 
-            sca = Animation.ptrim(temp.bonescale(boneid)) ' get object scale
+            sca = Animation.ptrim(part.bonescale(boneid)) ' get object scale
 
-            bob = bob + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
-            bob = bob + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
-            bob = bob + Str(sca.x) + ":" + Str(sca.y) + ":" + Str(sca.z) + vbCrLf
+            saveText = saveText + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
+            saveText = saveText + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
+            saveText = saveText + Str(sca.x) + ":" + Str(sca.y) + ":" + Str(sca.z) + vbCrLf
 
 
         Next
 
 
-        bob = bob + Effectparticles.Particles.Count.ToString + vbCrLf
+        saveText = saveText + Effectparticles.Particles.Count.ToString + vbCrLf
 
 
         For Each particle As KeyValuePair(Of Integer, Emit) In Effectparticles.Particles
 
-            bob = bob + particle.Value.saveemmiter + vbCrLf
+            saveText = saveText + particle.Value.saveemmiter + vbCrLf
 
             pos = Animation.ptrim(particle.Value.Position)
             quat = Animation.qtrim(particle.Value.Quaternion)
             TVcore.tvMath.TVQuaternionNormalize(quat, quat)
 
-            bob = bob + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
-            bob = bob + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
+            saveText = saveText + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
+            saveText = saveText + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
 
         Next
 
 
-        bob = bob + "~" + vbCrLf
+        saveText = saveText + "~" + vbCrLf
 
 
         Dim buildtex As String
@@ -487,30 +487,26 @@ Module savenload
 
             For Each anime As String In Loader.Anis
 
-                bob = bob + anime + vbCrLf + "!" + vbCrLf
+                saveText = saveText + anime + vbCrLf + "!" + vbCrLf
 
             Next
 
-            bob = bob + "~,~" + vbCrLf
+            saveText = saveText + "~,~" + vbCrLf
 
-            bob = bob + Loader.MonsterScale + vbCrLf
+            saveText = saveText + Loader.MonsterScale + vbCrLf
         ElseIf Loader.FileType = "Stuff" Then
 
-            bob = bob + "~" + Loader.MonsterScale + vbCrLf
+            saveText = saveText + "~" + Loader.MonsterScale + vbCrLf
 
         ElseIf Loader.FileType = "Hat" Then
 
 
-            Dim bald As String
-
-            bald = Loader.bald.ToString
-
-            bob = bob + "~" + bald
+            saveText = saveText + "~" + Loader.bald.ToString
 
         End If
 
 
-        Return bob
+        Return saveText
 
     End Function
 
