@@ -296,17 +296,17 @@ Module savenload
         ' are no parts.
         Dim meshjoin(monsterstuff.Objects.Count - 1) As Integer
 
-        Dim iny As Integer = 0
+        Dim i As Integer = 0
 
         ' Both loops go over the same dictionary, so each part is converted before its mesh index
         ' is read and is restored after the export.
-        For Each joo As KeyValuePair(Of Integer, things) In monsterstuff.Objects
+        For Each part As KeyValuePair(Of Integer, things) In monsterstuff.Objects
 
-            joo.Value.TurnToMesh()
+            part.Value.TurnToMesh()
 
-            meshjoin(iny) = joo.Value.mesh.GetIndex()
+            meshjoin(i) = part.Value.mesh.GetIndex()
 
-            iny = iny + 1
+            i = i + 1
 
         Next
 
@@ -316,9 +316,9 @@ Module savenload
         Try
             DirectExport.SaveMeshGroupToX(meshjoin, filename, 0)
         Finally
-            For Each joo As KeyValuePair(Of Integer, things) In monsterstuff.Objects
+            For Each part As KeyValuePair(Of Integer, things) In monsterstuff.Objects
 
-                joo.Value.MushMesh()
+                part.Value.MushMesh()
 
 
             Next
