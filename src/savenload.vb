@@ -35,9 +35,9 @@ Module savenload
         ' image bytes.
         SaveSurface.SaveTexture(savename, MTV3D65.CONST_TV_IMAGEFORMAT.TV_IMAGE_PNG) 'save out image
 
-        Dim MyString As String
+        Dim saveText As String
 
-        MyString = SaveString()
+        saveText = SaveString()
 
         ' Append mode keeps the PNG bytes, so a reader has to find the blank line and the
         ' "StartData" marker after the image data.
@@ -46,7 +46,7 @@ Module savenload
         ' as typed.
         Dim oWrite As StreamWriter = New StreamWriter(oFile, System.Text.Encoding.GetEncoding("windows-1252"))
 
-        oWrite.Write(MyString)
+        oWrite.Write(saveText)
         oWrite.Close()
 
         MakerDisplay.StatusLabel.Text = "Your Creation Saved! :D"
@@ -353,15 +353,15 @@ Module savenload
         SaveSurface.SaveTexture(savename, MTV3D65.CONST_TV_IMAGEFORMAT.TV_IMAGE_PNG) 'save out image
 
 
-        Dim myString As String
+        Dim saveText As String
 
-        myString = NewSaveString()
+        saveText = NewSaveString()
 
 
         Dim oFile As New FileStream(savename, FileMode.Append, FileAccess.Write, FileShare.Inheritable)
         Dim oWrite As StreamWriter = New StreamWriter(oFile, System.Text.Encoding.GetEncoding("windows-1252"))
 
-        oWrite.Write(myString)
+        oWrite.Write(saveText)
         oWrite.Close()
 
 
