@@ -132,37 +132,37 @@ Module Input
                     ' An actor's name is its key in Objects. The actor is drawn alone to
                     ' RenderSurface to produce the glow outline.
                     If CollisionResult.GetCollisionObjectType = CONST_TV_OBJECT_TYPE.TV_OBJECT_ACTOR Then
-                        Dim be As TVActor
-                        be = CollisionResult.GetCollisionActor
-                        MakerDisplay.StatusLabel.Text = be.GetName
-                        HoverObject = Val(be.GetName)
+                        Dim actor As TVActor
+                        actor = CollisionResult.GetCollisionActor
+                        MakerDisplay.StatusLabel.Text = actor.GetName
+                        HoverObject = Val(actor.GetName)
                         RenderSurface.StartRender()
                         Screen.Draw_Background()
-                        be.Render()
+                        actor.Render()
                         RenderSurface.EndRender()
                         Effect.UpdateGlow()
 
                     ElseIf CollisionResult.GetCollisionObjectType = CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH Then
-                        Dim be As String = CollisionResult.GetCollisionMesh.GetMeshName
-                        Dim bb() As String
-                        MakerDisplay.StatusLabel.Text = be
+                        Dim meshName As String = CollisionResult.GetCollisionMesh.GetMeshName
+                        Dim nameFields() As String
+                        MakerDisplay.StatusLabel.Text = meshName
 
                         ' In a bone cube name split on ":", the third field is the key into
                         ' bonecube.
-                        If be.StartsWith("br") Then
-                            bb = be.Split(":")
+                        If meshName.StartsWith("br") Then
+                            nameFields = meshName.Split(":")
                             SyncLock Objects
                                 If Objects.ContainsKey(msphere.connectid) Then
-                                    Dim tmpint As Integer = Val(bb(2))
-                                    If Objects(msphere.connectid).bonecube.ContainsKey(tmpint) Then
-                                        Objects(msphere.connectid).bonecube(tmpint).SetMaterial(bmath)
+                                    Dim boneKey As Integer = Val(nameFields(2))
+                                    If Objects(msphere.connectid).bonecube.ContainsKey(boneKey) Then
+                                        Objects(msphere.connectid).bonecube(boneKey).SetMaterial(bmath)
                                     End If
                                 End If
                             End SyncLock
                         Else
                             ' Hovering "csz" highlights msphere.csx and "csx" highlights msphere.csz.
                             ' The arrows and csy match directly.
-                            Select Case be
+                            Select Case meshName
                                 Case "x"
                                     msphere.x.SetMaterial(matxh)
                                     sethcursor()
@@ -284,14 +284,14 @@ Module Input
                         selectobject(selectnum)
                     End If
                 Else
-                    Dim be As String = CollisionResult.GetCollisionMesh.GetMeshName
-                    Dim bb() As String
+                    Dim meshName As String = CollisionResult.GetCollisionMesh.GetMeshName
+                    Dim nameFields() As String
 
                     ' Bone meshes are named with a leading "b", and the third ":" field is the
                     ' bone number.
-                    If be.StartsWith("b") Then
-                        bb = be.Split(":")
-                        selectbone(Val(bb(2)))
+                    If meshName.StartsWith("b") Then
+                        nameFields = meshName.Split(":")
+                        selectbone(Val(nameFields(2)))
                     End If
                 End If
             End If
@@ -315,15 +315,15 @@ Module Input
     ''' example, with snap 0.5 and p.x 12.3: 12.3/50 = 0.246, which rounds to 0.25, giving 12.5.
     ''' </summary>
     Public Function ptrim(ByVal p As TV_3DVECTOR, ByVal snap As TV_3DVECTOR) As TV_3DVECTOR
-        Dim tog As Boolean
+        Dim snapping As Boolean
         If snap.x = 0 Then
-            tog = False
+            snapping = False
 
         Else
-            tog = True
+            snapping = True
 
         End If
-        If tog = True Then
+        If snapping = True Then
             Dim s As Single
             s = snap.x * 100
             p.x = Math.Round((p.x / s), 2, MidpointRounding.ToEven) * s
@@ -346,7 +346,7 @@ Module Input
 
                     ' The release state is captured once so the whole frame acts on the same
                     ' value.
-                    Dim slide As Boolean = globalclickup
+                    Dim released As Boolean = globalclickup
                     ' The part being dragged is hidden during the pick so the ray does not hit the
                     ' part itself.
                     Objects(selectedobject).Toggle(False)
@@ -363,33 +363,33 @@ Module Input
                     groundobject.Enable(False)
 
                     If CollisionResult.IsCollision = True Then
-                        Dim rim As TV_3DVECTOR
-                        Dim tim As TV_3DVECTOR
-                        tim = ptrim(CollisionResult.GetCollisionImpact, globals.Vector3(positionsnap, positionsnap, positionsnap))
-                        rim = CollisionResult.GetCollisionNormal
-                        Objects(selectedobject).Position = tim
+                        Dim lookPoint As TV_3DVECTOR
+                        Dim impact As TV_3DVECTOR
+                        impact = ptrim(CollisionResult.GetCollisionImpact, globals.Vector3(positionsnap, positionsnap, positionsnap))
+                        lookPoint = CollisionResult.GetCollisionNormal
+                        Objects(selectedobject).Position = impact
                         ' The part looks at the impact point plus the surface normal, then turns
                         ' 90 degrees about X. setbase stores the resulting pose.
-                        tvMath.TVVec3Add(rim, tim, rim)
-                        Objects(selectedobject).A.LookAtPoint(rim)
+                        tvMath.TVVec3Add(lookPoint, impact, lookPoint)
+                        Objects(selectedobject).A.LookAtPoint(lookPoint)
                         Objects(selectedobject).A.RotateX(90)
                         Objects(selectedobject).Quaternion = Objects(selectedobject).A.GetQuaternion
                         Objects(selectedobject).setbase()
 
-                        If slide = True Then
+                        If released = True Then
                             If CollisionResult.GetCollisionObjectType = CONST_TV_OBJECT_TYPE.TV_OBJECT_ACTOR Then 'if an object was selected,
                                 Dim selectnum As Integer
-                                Dim PnQ As PnQ
+                                Dim pose As PnQ
                                 selectnum = Val(CollisionResult.GetCollisionActor.GetName) 'connect to it
-                                PnQ = New PnQ
-                                PnQ.Position = Objects(selectedobject).Position
-                                PnQ.Quaternion = Objects(selectedobject).Quaternion
+                                pose = New PnQ
+                                pose.Position = Objects(selectedobject).Position
+                                pose.Quaternion = Objects(selectedobject).Quaternion
                                 ' The world pose is converted through RealativeLoc before
                                 ' ConnectTo, and that result is assigned after connecting.
-                                PnQ = RealativeLoc(Objects(selectnum), PnQ)
+                                pose = RealativeLoc(Objects(selectnum), pose)
                                 Objects(selectedobject).ConnectTo(Objects(selectnum))
-                                Objects(selectedobject).Quaternion = PnQ.Quaternion
-                                Objects(selectedobject).Position = PnQ.Position
+                                Objects(selectedobject).Quaternion = pose.Quaternion
+                                Objects(selectedobject).Position = pose.Position
                                 Objects(selectedobject).setbase()
 
                             Else
@@ -398,7 +398,7 @@ Module Input
                             End If
                         End If
 
-                    ElseIf slide = True Then
+                    ElseIf released = True Then
 
                         ' Releasing over nothing restores the matrix saved before the slide began.
                         Objects(selectedobject).A.SetMatrix(lastspotbeforeslide)
@@ -410,7 +410,7 @@ Module Input
                     End If
                     ' On release the slide mode ends. Bones are hidden on every object except the
                     ' one the gizmo is connected to, and the normal timer resumes.
-                    If slide = True Then
+                    If released = True Then
 
                         MakerDisplay.PartsList.Enabled = True
                         MakerDisplay.OtherPartPlaceTimer.Stop()
@@ -453,13 +453,13 @@ Module Input
 
 
                 If CollisionResult.IsCollision = True Then
-                    Dim rim As TV_3DVECTOR
-                    Dim tim As TV_3DVECTOR
-                    tim = ptrim(CollisionResult.GetCollisionImpact, globals.Vector3(positionsnap, positionsnap, positionsnap))
-                    rim = CollisionResult.GetCollisionNormal
-                    Objects(wobjectcount).Position = tim
-                    tvMath.TVVec3Add(rim, tim, rim)
-                    Objects(wobjectcount).A.LookAtPoint(rim)
+                    Dim lookPoint As TV_3DVECTOR
+                    Dim impact As TV_3DVECTOR
+                    impact = ptrim(CollisionResult.GetCollisionImpact, globals.Vector3(positionsnap, positionsnap, positionsnap))
+                    lookPoint = CollisionResult.GetCollisionNormal
+                    Objects(wobjectcount).Position = impact
+                    tvMath.TVVec3Add(lookPoint, impact, lookPoint)
+                    Objects(wobjectcount).A.LookAtPoint(lookPoint)
                     Objects(wobjectcount).A.RotateX(90)
                     Objects(wobjectcount).A.Update()
                     Objects(wobjectcount).Quaternion = Objects(wobjectcount).A.GetQuaternion
@@ -471,14 +471,14 @@ Module Input
                             Dim selectnum As Integer
 
                             selectnum = Val(CollisionResult.GetCollisionActor.GetName) 'connect to it
-                            Dim PnQ As PnQ
-                            PnQ = New PnQ
-                            PnQ.Position = Objects(wobjectcount).Position
-                            PnQ.Quaternion = Objects(wobjectcount).Quaternion
-                            PnQ = RealativeLoc(Objects(selectnum), PnQ)
+                            Dim pose As PnQ
+                            pose = New PnQ
+                            pose.Position = Objects(wobjectcount).Position
+                            pose.Quaternion = Objects(wobjectcount).Quaternion
+                            pose = RealativeLoc(Objects(selectnum), pose)
                             Objects(wobjectcount).ConnectTo(Objects(selectnum))
-                            Objects(wobjectcount).Position = PnQ.Position
-                            Objects(wobjectcount).Quaternion = PnQ.Quaternion
+                            Objects(wobjectcount).Position = pose.Position
+                            Objects(wobjectcount).Quaternion = pose.Quaternion
                             ' dohistory is set just before MakeChange so this placement becomes
                             ' exactly one undo step.
                             dohistory = True
@@ -510,7 +510,7 @@ Module Input
     ''' </summary>
     Function RealativeLoc(ByVal base As things, ByVal Loc As PnQ) As PnQ
         CHelper.Enable(True)
-        Dim rim As New PnQ
+        Dim relative As New PnQ
         CHelper.AttachTo(CONST_TV_NODETYPE.TV_NODE_NONE, 0, 0)
         CHelper.SetMatrix(mreset)
         Dim hold As TV_3DVECTOR
@@ -519,12 +519,12 @@ Module Input
         CHelper.SetQuaternion(Loc.Quaternion)
         CHelper.AttachTo(CONST_TV_NODETYPE.TV_NODE_ACTOR, base.A.GetIndex, 0, True)
         CHelper.Update()
-        rim.Position = CHelper.GetPosition
+        relative.Position = CHelper.GetPosition
         ' The quaternion is normalized before it is stored on the part.
-        tvMath.TVQuaternionNormalize(rim.Quaternion, CHelper.GetQuaternion)
+        tvMath.TVQuaternionNormalize(relative.Quaternion, CHelper.GetQuaternion)
         CHelper.AttachTo(CONST_TV_NODETYPE.TV_NODE_NONE, 0, 0)
         CHelper.Enable(False)
-        Return rim
+        Return relative
     End Function
 
     Public Sub selectobject(ByVal number As Integer)
