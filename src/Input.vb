@@ -513,9 +513,7 @@ Module Input
         Dim relative As New PnQ
         CHelper.AttachTo(CONST_TV_NODETYPE.TV_NODE_NONE, 0, 0)
         CHelper.SetMatrix(mreset)
-        Dim hold As TV_3DVECTOR
-        hold = Loc.Position
-        CHelper.SetPosition(hold.x, hold.y, hold.z)
+        CHelper.SetPosition(Loc.Position.x, Loc.Position.y, Loc.Position.z)
         CHelper.SetQuaternion(Loc.Quaternion)
         CHelper.AttachTo(CONST_TV_NODETYPE.TV_NODE_ACTOR, base.A.GetIndex, 0, True)
         CHelper.Update()
@@ -561,9 +559,9 @@ Module Input
     Public Function Collide() As Boolean
         ' Because the second pick runs only on a miss, a bone in front of or behind a part always
         ' wins. The result stays in CollisionResult for the callers.
-        CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, 1, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING) 'test for the bones first
+        CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING) 'test for the bones first
         If CollisionResult.IsCollision = False Then
-            CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, 8, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
+            CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, CONST_TV_OBJECT_TYPE.TV_OBJECT_ACTOR, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
         End If
         Collide = CollisionResult.IsCollision
     End Function
