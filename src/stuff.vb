@@ -50,7 +50,7 @@ Public Module stuff
         ''sliding
         If downed AndAlso Not objid = 0 And Not action = "" Then
             Dim slidescrx, slidescry, move2screenx As Single
-            Dim slidein As TV_3DVECTOR
+            Dim scaleStep As TV_3DVECTOR
             ' Zoom-scaled drag distance. Example: 100 px right at zzoom 100 gives 100 * 1 / 50 = 2
             ' units.
             slidescrx = ((Input.tmpMouseX - stx) * (Input.zzoom / 100)) / 50
@@ -69,25 +69,25 @@ Public Module stuff
                 slidescrx /= 50
                 Select Case action
                     Case "z"
-                        slidein = TVcore.globals.Vector3(0, 0, slidescrx)
-                        ScaleSelected(slidein)
+                        scaleStep = TVcore.globals.Vector3(0, 0, slidescrx)
+                        ScaleSelected(scaleStep)
                     Case "y"
-                        slidein = TVcore.globals.Vector3(0, slidescrx, 0)
-                        ScaleSelected(slidein)
+                        scaleStep = TVcore.globals.Vector3(0, slidescrx, 0)
+                        ScaleSelected(scaleStep)
                     Case "x"
-                        slidein = TVcore.globals.Vector3(slidescrx, 0, 0)
-                        ScaleSelected(slidein)
+                        scaleStep = TVcore.globals.Vector3(slidescrx, 0, 0)
+                        ScaleSelected(scaleStep)
                     Case "csx"
-                        slidein = TVcore.globals.Vector3(slidescrx, slidescrx, slidescrx)
-                        ScaleSelected(slidein)
+                        scaleStep = TVcore.globals.Vector3(slidescrx, slidescrx, slidescrx)
+                        ScaleSelected(scaleStep)
                     Case "csy"
-                        slidein = TVcore.globals.Vector3(slidescrx, slidescrx, slidescrx)
-                        ScaleSelected(slidein)
+                        scaleStep = TVcore.globals.Vector3(slidescrx, slidescrx, slidescrx)
+                        ScaleSelected(scaleStep)
                     Case "csz"
-                        slidein = TVcore.globals.Vector3(slidescrx, slidescrx, slidescrx)
-                        ScaleSelected(slidein)
+                        scaleStep = TVcore.globals.Vector3(slidescrx, slidescrx, slidescrx)
+                        ScaleSelected(scaleStep)
                 End Select
-                ScaleSelected(slidein)
+                ScaleSelected(scaleStep)
             Else
 
                 Select Case action
@@ -143,18 +143,18 @@ Public Module stuff
                         ' key.
                         holdcount += 1
                         If holdcount > 50 Then
-                            Dim queue2 As Integer = CInt(Val(TVcore.CollisionResult.GetCollisionActor().GetName()))
-                            lastspotbeforeslide = monsterstuff.Objects(queue2).A.GetMatrix()
+                            Dim partId As Integer = CInt(Val(TVcore.CollisionResult.GetCollisionActor().GetName()))
+                            lastspotbeforeslide = monsterstuff.Objects(partId).A.GetMatrix()
                             '' make a copy
                             If TVcore.InputEngine.IsKeyPressed(CONST_TV_KEY.TV_KEY_LEFTCONTROL) Then
-                                queue2 = TVcore.copything(queue2)
-                                Input.selectobject(queue2)
-                                monsterstuff.Objects(queue2).Disconnect()
+                                partId = TVcore.copything(partId)
+                                Input.selectobject(partId)
+                                monsterstuff.Objects(partId).Disconnect()
                                 holdcount = 0
                                 Input.startslidingpart()
                             Else
-                                Input.selectobject(queue2)
-                                monsterstuff.Objects(queue2).Disconnect()
+                                Input.selectobject(partId)
+                                monsterstuff.Objects(partId).Disconnect()
                                 holdcount = 0
                                 Input.startslidingpart()
                             End If
