@@ -92,23 +92,17 @@ Public Module stuff
 
                 Select Case action
                     Case "x"
-                        Dim a As TV_3DVECTOR = TVcore.globals.Vector3(slidescrx, 0, 0)
-                        PositionSelected(a)
+                        PositionSelected(TVcore.globals.Vector3(slidescrx, 0, 0))
                     Case "y"
-                        Dim a As TV_3DVECTOR = TVcore.globals.Vector3(0, slidescrx, 0)
-                        PositionSelected(a)
+                        PositionSelected(TVcore.globals.Vector3(0, slidescrx, 0))
                     Case "z"
-                        Dim a As TV_3DVECTOR = TVcore.globals.Vector3(0, 0, slidescrx)
-                        PositionSelected(a)
+                        PositionSelected(TVcore.globals.Vector3(0, 0, slidescrx))
                     Case "csx"
-                        Dim q As TV_3DQUATERNION = Rotateify(TVcore.globals.Vector3(move2screenx, 0, 0))
-                        RotateSelected(q)
+                        RotateSelected(Rotateify(TVcore.globals.Vector3(move2screenx, 0, 0)))
                     Case "csy"
-                        Dim q As TV_3DQUATERNION = Rotateify(TVcore.globals.Vector3(0, move2screenx, 0))
-                        RotateSelected(q)
+                        RotateSelected(Rotateify(TVcore.globals.Vector3(0, move2screenx, 0)))
                     Case "csz"
-                        Dim q As TV_3DQUATERNION = Rotateify(TVcore.globals.Vector3(0, 0, move2screenx))
-                        RotateSelected(q)
+                        RotateSelected(Rotateify(TVcore.globals.Vector3(0, 0, move2screenx)))
                 End Select
             End If
         End If
