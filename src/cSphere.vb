@@ -88,21 +88,21 @@ Public Class csphere
                     ' Bone 0 means the whole object: position and rotation come from the actor
                     ' itself.
                     If BoneID = 0 Then
-                        Dim ff As MTV3D65.TV_3DVECTOR = monsterstuff.Objects(objectID).A.GetPosition
-                        Dim rr As MTV3D65.TV_3DVECTOR = monsterstuff.Objects(objectID).A.GetRotation
-                        MakerDisplay.TextBox3.Text = ff.x
-                        MakerDisplay.TextBox4.Text = ff.y
-                        MakerDisplay.TextBox5.Text = ff.z
+                        Dim shown As MTV3D65.TV_3DVECTOR = monsterstuff.Objects(objectID).A.GetPosition
+                        Dim rotation As MTV3D65.TV_3DVECTOR = monsterstuff.Objects(objectID).A.GetRotation
+                        MakerDisplay.TextBox3.Text = shown.x
+                        MakerDisplay.TextBox4.Text = shown.y
+                        MakerDisplay.TextBox5.Text = shown.z
 
-                        MakerDisplay.TextBox28.Text = rr.x
-                        MakerDisplay.TextBox27.Text = rr.y
-                        MakerDisplay.TextBox26.Text = rr.z
+                        MakerDisplay.TextBox28.Text = rotation.x
+                        MakerDisplay.TextBox27.Text = rotation.y
+                        MakerDisplay.TextBox26.Text = rotation.z
 
                         ' For the whole object, the scale shown is that of bone 1.
-                        ff = monsterstuff.Objects(objectID).bonescale(1)
-                        MakerDisplay.TextBox9.Text = ff.x
-                        MakerDisplay.TextBox8.Text = ff.y
-                        MakerDisplay.TextBox6.Text = ff.z
+                        shown = monsterstuff.Objects(objectID).bonescale(1)
+                        MakerDisplay.TextBox9.Text = shown.x
+                        MakerDisplay.TextBox8.Text = shown.y
+                        MakerDisplay.TextBox6.Text = shown.z
 
                         sphere.AttachTo(MTV3D65.CONST_TV_NODETYPE.TV_NODETYPE_ACTOR, monsterstuff.Objects(objectID).A.GetIndex, 0, False)
                         cube.AttachTo(MTV3D65.CONST_TV_NODETYPE.TV_NODETYPE_ACTOR, monsterstuff.Objects(objectID).A.GetIndex, 0, False, True)
@@ -114,21 +114,21 @@ Public Class csphere
                         cube.SetMatrix(TVcore.mreset)
                         cube.AttachTo(MTV3D65.CONST_TV_NODETYPE.TV_NODETYPE_ACTOR, monsterstuff.Objects(objectID).A.GetIndex, BoneID, False)
 
-                        Dim ff As MTV3D65.TV_3DVECTOR = monsterstuff.Objects(objectID).A.GetBonePosition(BoneID)
+                        Dim shown As MTV3D65.TV_3DVECTOR = monsterstuff.Objects(objectID).A.GetBonePosition(BoneID)
                         ' Rotation shown is the actor's, not the bone's.
-                        Dim rr As MTV3D65.TV_3DVECTOR = monsterstuff.Objects(objectID).A.GetRotation
-                        MakerDisplay.TextBox3.Text = ff.x
-                        MakerDisplay.TextBox4.Text = ff.y
-                        MakerDisplay.TextBox5.Text = ff.z
+                        Dim rotation As MTV3D65.TV_3DVECTOR = monsterstuff.Objects(objectID).A.GetRotation
+                        MakerDisplay.TextBox3.Text = shown.x
+                        MakerDisplay.TextBox4.Text = shown.y
+                        MakerDisplay.TextBox5.Text = shown.z
 
-                        MakerDisplay.TextBox28.Text = rr.x
-                        MakerDisplay.TextBox27.Text = rr.y
-                        MakerDisplay.TextBox26.Text = rr.z
+                        MakerDisplay.TextBox28.Text = rotation.x
+                        MakerDisplay.TextBox27.Text = rotation.y
+                        MakerDisplay.TextBox26.Text = rotation.z
 
-                        ff = monsterstuff.Objects(objectID).bonescale(BoneID)
-                        MakerDisplay.TextBox9.Text = ff.x
-                        MakerDisplay.TextBox8.Text = ff.y
-                        MakerDisplay.TextBox6.Text = ff.z
+                        shown = monsterstuff.Objects(objectID).bonescale(BoneID)
+                        MakerDisplay.TextBox9.Text = shown.x
+                        MakerDisplay.TextBox8.Text = shown.y
+                        MakerDisplay.TextBox6.Text = shown.z
 
                         sphere.SetMatrix(TVcore.mreset)
                         sphere.AttachTo(MTV3D65.CONST_TV_NODETYPE.TV_NODETYPE_ACTOR, monsterstuff.Objects(objectID).A.GetIndex, BoneID, False)
@@ -185,23 +185,23 @@ Public Class csphere
 
     End Sub
 
-    Private v As Boolean
+    Private isVisible As Boolean
     ''' <summary>
     ''' Enables or disables all six marker meshes; render draws them only while this is True.
     ''' </summary>
     Public Property Visable() As Boolean
         Get
-            Return v
+            Return isVisible
         End Get
         Set(ByVal Value As Boolean)
-            v = Value
-            x.Enable(v)
-            y.Enable(v)
-            z.Enable(v)
+            isVisible = Value
+            x.Enable(isVisible)
+            y.Enable(isVisible)
+            z.Enable(isVisible)
 
-            csx.Enable(v)
-            csy.Enable(v)
-            csz.Enable(v)
+            csx.Enable(isVisible)
+            csy.Enable(isVisible)
+            csz.Enable(isVisible)
 
 
         End Set
@@ -211,7 +211,7 @@ Public Class csphere
     ''' </summary>
     Public Sub render()
         update()
-        If v Then
+        If isVisible Then
             x.Render()
             y.Render()
             z.Render()
@@ -229,21 +229,21 @@ Public Class csphere
         ' units gives scale 0.5 and 3200 gives 2. At zero distance the scale is 0.
         Dim tdist As Single = TVcore.tvMath.GetDistanceVec3D(sphere.GetWorldPosition(TVcore.globals.Vector3(0, 0, 0)), TVcore.Camera.GetPosition) / 1600
 
-        ' Both branches enable the six meshes only while Visable holds; render checks v too.
+        ' Both branches enable the six meshes only while Visable holds; render checks isVisible too.
         If conboneid <> 0 Then
-            x.Enable(v)
-            y.Enable(v)
-            z.Enable(v)
-            csx.Enable(v)
-            csy.Enable(v)
-            csz.Enable(v)
+            x.Enable(isVisible)
+            y.Enable(isVisible)
+            z.Enable(isVisible)
+            csx.Enable(isVisible)
+            csy.Enable(isVisible)
+            csz.Enable(isVisible)
         Else
-            x.Enable(v)
-            y.Enable(v)
-            z.Enable(v)
-            csx.Enable(v)
-            csy.Enable(v)
-            csz.Enable(v)
+            x.Enable(isVisible)
+            y.Enable(isVisible)
+            z.Enable(isVisible)
+            csx.Enable(isVisible)
+            csy.Enable(isVisible)
+            csz.Enable(isVisible)
 
         End If
 
