@@ -40,18 +40,18 @@ Module materials
 
         matcam.SetPosition(2.5, 1, 0)
         matcam.LookAtMesh(matsphere)
-        Dim CurrentDir As System.IO.DirectoryInfo
+        Dim ddsDir As System.IO.DirectoryInfo
 
-        Dim matchess() As System.IO.DirectoryInfo
+        Dim ddsFolders() As System.IO.DirectoryInfo
         Dim directorycount As Integer
-        CurrentDir = New System.IO.DirectoryInfo(AppPath & "\DDS\")
-        matchess = CurrentDir.GetDirectories
-        directorycount = CurrentDir.GetDirectories.Length
+        ddsDir = New System.IO.DirectoryInfo(AppPath & "\DDS\")
+        ddsFolders = ddsDir.GetDirectories
+        directorycount = ddsDir.GetDirectories.Length
         Dim i As Object
-        ' The loop runs 1 to count and reads matchess(i - 1). Each DDS subfolder becomes one entry
+        ' The loop runs 1 to count and reads ddsFolders(i - 1). Each DDS subfolder becomes one entry
         ' in ComboBox2.
         For i = 1 To directorycount
-            MakerDisplay.ComboBox2.Items.Add(matchess(i - 1).Name)
+            MakerDisplay.ComboBox2.Items.Add(ddsFolders(i - 1).Name)
 
         Next
 
@@ -72,9 +72,9 @@ Module materials
                 monsterstuff.groundobject.Render()
             End If
 
-            For Each buah As KeyValuePair(Of Integer, things) In monsterstuff.Objects
+            For Each part As KeyValuePair(Of Integer, things) In monsterstuff.Objects
 
-                buah.Value.A.Render()
+                part.Value.A.Render()
             Next
             SyncLock matselection
                 For Each y As Integer In matselection
@@ -91,14 +91,14 @@ Module materials
             End SyncLock
             SyncLock Effectparticles.Particles
 
-                For Each y As KeyValuePair(Of Integer, Emit) In Effectparticles.Particles
-                    y.Value.Render()
+                For Each emitter As KeyValuePair(Of Integer, Emit) In Effectparticles.Particles
+                    emitter.Value.Render()
                 Next
                 partie.Update()
                 partie.Render()
-                For Each y As KeyValuePair(Of Integer, Emit) In Effectparticles.Particles
+                For Each emitter As KeyValuePair(Of Integer, Emit) In Effectparticles.Particles
                     ' Each emitter's scale is reset after the particles are drawn.
-                    y.Value.resetscale()
+                    emitter.Value.resetscale()
                 Next
             End SyncLock
 
