@@ -82,9 +82,7 @@ Public Module monsterstuff
         groundobject = Scene.CreateMeshBuilder("monsterground")
         groundobject.LoadTVM(AppPath + "\data\monsterground.tvm", True, False)
         groundobject.SetLightingMode(CONST_TV_LIGHTINGMODE.TV_LIGHTING_MANAGED)
-        Dim mat As Integer
-        mat = MFact.CreateLightMaterial(0.2, 0.1, 0.1, 0.9, 0.7, 0, "meh")
-        groundobject.SetMaterial(mat)
+        groundobject.SetMaterial(MFact.CreateLightMaterial(0.2, 0.1, 0.1, 0.9, 0.7, 0, "meh"))
         groundobject.SetScale(0.5, 0.5, 0.5)
         groundobject.Enable(False)
         groundobject.SetAlphaTest(True)
@@ -97,13 +95,13 @@ Public Module monsterstuff
         MakerDisplay.PartsList.Enabled = True
         MakerDisplay.PartsList.Items.Clear()
         Dim folderlocation As New IO.DirectoryInfo(My.Application.Info.DirectoryPath & "\TVA\")
-        Dim TVPartSelect As IO.FileInfo
-        For Each TVPartSelect In folderlocation.GetFiles("*.tva")
+        Dim partFile As IO.FileInfo
+        For Each partFile In folderlocation.GetFiles("*.tva")
             ' These three files are left out of the parts list.
-            If TVPartSelect.Name <> "pixel.tva" And _
-            "8bitNormish.tva" <> TVPartSelect.Name And _
-            "8bitNormishete.tva" <> TVPartSelect.Name Then
-                MakerDisplay.PartsList.Items.Add(TVPartSelect.Name)
+            If partFile.Name <> "pixel.tva" And _
+            "8bitNormish.tva" <> partFile.Name And _
+            "8bitNormishete.tva" <> partFile.Name Then
+                MakerDisplay.PartsList.Items.Add(partFile.Name)
             End If
         Next
     End Sub
