@@ -121,17 +121,14 @@ Public Class things
         ' Bones are only set up when the actor has at least three bones. Only names starting with
         ' "Bone" get a handle and a unit scale.
         If bcount >= 2 Then
-            For lol = 1 To bcount
-                Dim b As String = actor.GetBoneName(lol)
+            For boneid = 1 To bcount
+                Dim b As String = actor.GetBoneName(boneid)
                 If b.StartsWith("Bone") = True Then
-                    Dim boneid As Integer = lol
                     TVcore.tvMath.TVQuaternionRotationYawPitchRoll(boneq(boneid), 0.0F, 0.0F, 0.0F)
-                    Dim bq As TV_3DQUATERNION = boneq(boneid)
-                    Dim v As TV_3DVECTOR = TVcore.globals.Vector3(1, 1, 1)
-                    bonescale(boneid) = v
+                    bonescale(boneid) = TVcore.globals.Vector3(1, 1, 1)
                     boneadd(boneid)
                 End If
-            Next lol
+            Next boneid
         End If
         togglebones(False)
         baseboneadd()
@@ -156,17 +153,16 @@ Public Class things
         TVcore.tvMath.TVQuaternionRotationYawPitchRoll(Quaternion, 0, 0, 0)
         Dim bcount As Integer = actor.GetBoneCount() - 1
         If bcount >= 2 Then
-            For lol = 1 To bcount
-                Dim b As String = actor.GetBoneName(lol)
+            For boneid = 1 To bcount
+                Dim b As String = actor.GetBoneName(boneid)
                 If b.StartsWith("Bone") = True Then
-                    Dim boneid As Integer = lol
                     ' Copied values go through the bonescale setter, so scales are clamped again.
                     boneq(boneid) = dupe.boneq(boneid)
                     bonescale(boneid) = dupe.bonescale(boneid)
                     bonetra(boneid) = dupe.bonetra(boneid)
                     boneadd(boneid)
                 End If
-            Next lol
+            Next boneid
         End If
         baseboneadd()
         setbase()
@@ -230,9 +226,9 @@ Public Class things
     ''' </summary>
     Public Sub togglebones(ByVal v As Boolean)
         If My.Forms.MakerDisplay.AnimateTimer.Enabled = False Or v = False Then
-            For Each bob As KeyValuePair(Of Integer, TVMesh) In bonecube
-                bob.Value.Enable(v)
-            Next bob
+            For Each handle As KeyValuePair(Of Integer, TVMesh) In bonecube
+                handle.Value.Enable(v)
+            Next handle
         End If
     End Sub
     ''' <summary>
@@ -326,8 +322,8 @@ Public Class things
             For X = 1 To bcount
                 Dim b As String = actor.GetBoneName(X)
                 If b.StartsWith("rBone") = True Or b.StartsWith("Bone") = True Then
-                    Dim bfs As TV_3DVECTOR = actor.GetBonePosition(X, False)
-                    Dim d As Single = TVcore.tvMath.GetDistanceVec3D(v, bfs)
+                    Dim bonepos As TV_3DVECTOR = actor.GetBonePosition(X, False)
+                    Dim d As Single = TVcore.tvMath.GetDistanceVec3D(v, bonepos)
                     If d < dist Then
                         dist = d
                         boneid = X
@@ -354,10 +350,9 @@ Public Class things
     Sub descalebones()
         Dim bcount As Integer = actor.GetBoneCount - 1
         If bcount >= 2 Then
-            For X As Integer = 1 To bcount
-                Dim b As String = actor.GetBoneName(X)
+            For boneid As Integer = 1 To bcount
+                Dim b As String = actor.GetBoneName(boneid)
                 If b.StartsWith("Bone") = True Then
-                    Dim boneid As Integer = X
                     actor.SetBoneScale(boneid, 1, 1, 1)
                 End If
             Next
@@ -368,10 +363,9 @@ Public Class things
     Sub rescalebones()
         Dim bcount As Integer = actor.GetBoneCount - 1
         If bcount >= 2 Then
-            For X As Integer = 1 To bcount
-                Dim b As String = actor.GetBoneName(X)
+            For boneid As Integer = 1 To bcount
+                Dim b As String = actor.GetBoneName(boneid)
                 If b.StartsWith("Bone") = True Then
-                    Dim boneid As Integer = X
                     Dim sc As TV_3DVECTOR = bonesca(boneid)
                     actor.SetBoneScale(boneid, sc.x, sc.y, sc.z)
                 End If
@@ -498,46 +492,46 @@ Public Class things
     ''' the node goes from (10,0,0) to (10,0,5), the result is basebonepos + (0,0,5).
     ''' </summary>
     Public Function MoveBone(ByVal boneid As Integer, ByVal value As TV_3DVECTOR) As TV_3DVECTOR
-        Dim tru As TV_3DVECTOR
+        Dim newpos As TV_3DVECTOR
         boneposition(boneid) = basebonepos(boneid)
         actor.Update()
         node.SetMatrix(actor.GetBoneMatrix(boneid, True))
-        Dim lol As TV_3DVECTOR = node.GetPosition
+        Dim startpos As TV_3DVECTOR = node.GetPosition
         node.MoveRelative(value.z, value.y, value.x)
-        tru = node.GetPosition
-        TVcore.tvMath.TVVec3Subtract(tru, tru, lol)
-        TVcore.tvMath.TVVec3Add(tru, tru, basebonepos(boneid))
-        boneposition(boneid) = tru
-        Return tru
+        newpos = node.GetPosition
+        TVcore.tvMath.TVVec3Subtract(newpos, newpos, startpos)
+        TVcore.tvMath.TVVec3Add(newpos, newpos, basebonepos(boneid))
+        boneposition(boneid) = newpos
+        Return newpos
     End Function
     ''' <summary>
     ''' Records each handle bone's world position in the current pose. ScaleBonePositions uses it as
     ''' the unit offset.
     ''' </summary>
     Sub setBoneScaler()
-        For Each scal As KeyValuePair(Of Integer, TVMesh) In bonecube
+        For Each handle As KeyValuePair(Of Integer, TVMesh) In bonecube
             actor.Update()
-            node.SetMatrix(actor.GetBoneMatrix(scal.Key, True))
-            BoneScaler(scal.Key) = node.GetPosition
-        Next scal
+            node.SetMatrix(actor.GetBoneMatrix(handle.Key, True))
+            BoneScaler(handle.Key) = node.GetPosition
+        Next handle
     End Sub
     Sub ScaleBonePositions(ByVal amount As Single)
-        For Each scal As KeyValuePair(Of Integer, TVMesh) In bonecube
-            boneposition(scal.Key) = basebonepos(scal.Key)
+        For Each handle As KeyValuePair(Of Integer, TVMesh) In bonecube
+            boneposition(handle.Key) = basebonepos(handle.Key)
             actor.Update()
-            node.SetMatrix(actor.GetBoneMatrix(scal.Key, True))
-            Dim pend As TV_3DVECTOR = node.GetPosition
-            Dim tru As New TV_3DVECTOR
+            node.SetMatrix(actor.GetBoneMatrix(handle.Key, True))
+            Dim startpos As TV_3DVECTOR = node.GetPosition
+            Dim newpos As New TV_3DVECTOR
             Dim zero As TV_3DVECTOR = TVcore.globals.Vector3(0, 0, 0)
             ' Lerp toward zero by 1 - amount gives BoneScaler * amount. For example, (0,10,0) with
             ' amount 0.5 gives (0,5,0), and amount 0 leaves the bone at its base.
-            TVcore.tvMath.TVVec3Lerp(tru, BoneScaler(scal.Key), zero, 1 - amount)
-            node.MoveRelative(tru.x, tru.y, tru.z)
-            tru = node.GetPosition
-            TVcore.tvMath.TVVec3Subtract(tru, tru, pend)
-            TVcore.tvMath.TVVec3Add(tru, tru, basebonepos(scal.Key))
-            boneposition(scal.Key) = tru
-        Next scal
+            TVcore.tvMath.TVVec3Lerp(newpos, BoneScaler(handle.Key), zero, 1 - amount)
+            node.MoveRelative(newpos.x, newpos.y, newpos.z)
+            newpos = node.GetPosition
+            TVcore.tvMath.TVVec3Subtract(newpos, newpos, startpos)
+            TVcore.tvMath.TVVec3Add(newpos, newpos, basebonepos(handle.Key))
+            boneposition(handle.Key) = newpos
+        Next handle
     End Sub
     ''' <summary>
     ''' The shared node is borrowed and then reattached to the scene. Any matrix it held is lost.
@@ -556,11 +550,11 @@ Public Class things
         basepos = Position
         baseq = Quaternion
         basesca = actor.GetScale
-        For Each ba As KeyValuePair(Of Integer, TVMesh) In bonecube
-            basebonesca(ba.Key) = bonescale(ba.Key)
-            basebonepos(ba.Key) = boneposition(ba.Key)
-            baseboneabspos(ba.Key) = BoneAbsPos(ba.Key)
-        Next ba
+        For Each handle As KeyValuePair(Of Integer, TVMesh) In bonecube
+            basebonesca(handle.Key) = bonescale(handle.Key)
+            basebonepos(handle.Key) = boneposition(handle.Key)
+            baseboneabspos(handle.Key) = BoneAbsPos(handle.Key)
+        Next handle
     End Sub
     Public Sub restoreBase()
         Quaternion = baseq
