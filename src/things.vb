@@ -26,7 +26,7 @@ Public Class things
     Public BaseScale As TV_3DVECTOR
     Public name As String
     Public fullpath As String
-    Dim T As Integer
+    Dim textureid As Integer
     Public basebone As TVMesh
     Public isskin As Boolean
     Public isteam As Boolean
@@ -139,17 +139,17 @@ Public Class things
     ''' Clones another part. It shares that part's file path, duplicates its actor, and gets its own
     ''' copy of its material.
     ''' </summary>
-    Sub Dupe(ByVal dupe As things)
-        fullpath = dupe.fullpath
+    Sub Dupe(ByVal original As things)
+        fullpath = original.fullpath
         MyCog = New Cog
         node = TVcore.Scene.CreateNode(index)
         name = index.ToString
-        actor = dupe.A.Duplicate(name)
-        Texture = dupe.Texture
-        Quaternion = dupe.Quaternion
-        Position = dupe.Position
-        myMaterial = dupe.myMaterial
-        ' This resets the rotation copied from dupe, so the clone starts unrotated.
+        actor = original.A.Duplicate(name)
+        Texture = original.Texture
+        Quaternion = original.Quaternion
+        Position = original.Position
+        myMaterial = original.myMaterial
+        ' This resets the rotation copied from original, so the clone starts unrotated.
         TVcore.tvMath.TVQuaternionRotationYawPitchRoll(Quaternion, 0, 0, 0)
         Dim bcount As Integer = actor.GetBoneCount() - 1
         If bcount >= 2 Then
@@ -157,9 +157,9 @@ Public Class things
                 Dim b As String = actor.GetBoneName(boneid)
                 If b.StartsWith("Bone") = True Then
                     ' Copied values go through the bonescale setter, so scales are clamped again.
-                    boneq(boneid) = dupe.boneq(boneid)
-                    bonescale(boneid) = dupe.bonescale(boneid)
-                    bonetra(boneid) = dupe.bonetra(boneid)
+                    boneq(boneid) = original.boneq(boneid)
+                    bonescale(boneid) = original.bonescale(boneid)
+                    bonetra(boneid) = original.bonetra(boneid)
                     boneadd(boneid)
                 End If
             Next boneid
@@ -171,12 +171,12 @@ Public Class things
     End Sub
     Public Property Texture() As Integer
         Get
-            Return T
+            Return textureid
         End Get
         Set(ByVal value As Integer)
             ' Setting a texture also turns alpha testing on.
-            T = value
-            actor.SetTexture(T)
+            textureid = value
+            actor.SetTexture(textureid)
             actor.SetAlphaTest(True, 1, True)
         End Set
     End Property
@@ -258,28 +258,28 @@ Public Class things
 #End Region
 #Region "Material stuff"
     ''' <summary>
-    ''' Format is "r:g:b:a/r:g:b:a" (diffuse/emissive). When m is False it adds "/Team", or else
+    ''' Format is "r:g:b:a/r:g:b:a" (diffuse/emissive). When monsterfile is False it adds "/Team", or else
     ''' "/True" or "/False" for isskin. Team wins over isskin. Single.ToString follows the current
     ''' culture, so the decimal separator can differ between machines.
     ''' </summary>
-    Public Function savemat(ByVal m As Boolean) As String
+    Public Function savemat(ByVal monsterfile As Boolean) As String
         ' Read into its own variable, since the myMaterial setter deletes whatever matnum holds.
         Dim shown As Integer = actor.GetMaterial
         dif = TVcore.MFact.GetDiffuse(shown)
         emi = TVcore.MFact.GetEmissive(shown)
         Dim out As String
-        If m = True Then
-            out = cts(dif) + "/" + cts(emi)
+        If monsterfile = True Then
+            out = colorstring(dif) + "/" + colorstring(emi)
         Else
             If isteam = True Then
-                out = cts(dif) + "/" + cts(emi) + "/Team"
+                out = colorstring(dif) + "/" + colorstring(emi) + "/Team"
             Else
-                out = cts(dif) + "/" + cts(emi) + "/" + CStr(isskin)
+                out = colorstring(dif) + "/" + colorstring(emi) + "/" + CStr(isskin)
             End If
         End If
         Return out
     End Function
-    Private Function cts(ByVal col As TV_COLOR) As String
+    Private Function colorstring(ByVal col As TV_COLOR) As String
         Dim out As String = col.r.ToString + ":" + col.g.ToString + ":" + col.b.ToString + ":" + col.a.ToString
         Return out
     End Function
