@@ -55,8 +55,8 @@ Public Class things
         actor.Update()
         mesh = TVcore.Scene.CreateMeshBuilder()
         mesh = actor.GetDeformedMesh
-        mesh.SetBlendingMode(1)
-        mesh.SetLightingMode(2, 0, 2)
+        mesh.SetBlendingMode(CONST_TV_BLENDINGMODE.TV_BLEND_ALPHA)
+        mesh.SetLightingMode(CONST_TV_LIGHTINGMODE.TV_LIGHTING_MANAGED, 0, 2)
         mesh.WeldVertices()
         mesh.ComputeNormalsEx(True)
         mesh.SetTexture(actor.GetTexture)
@@ -195,8 +195,8 @@ Public Class things
         bonecube(bone).CreateSphere(6, 6, 6)
         bonecube(bone).SetMaterial(bsmat)
         bonecube(bone).SetAlphaTest(True)
-        bonecube(bone).SetBlendingMode(1)
-        bonecube(bone).SetLightingMode(2, 2, 2)
+        bonecube(bone).SetBlendingMode(CONST_TV_BLENDINGMODE.TV_BLEND_ALPHA)
+        bonecube(bone).SetLightingMode(CONST_TV_LIGHTINGMODE.TV_LIGHTING_MANAGED, 2, 2)
         bonecube(bone).Enable(False)
         bonecube(bone).SetOverlay(True)
     End Sub
@@ -205,8 +205,8 @@ Public Class things
         bonecube(bone).CreateBox(7, 7, 7)
         bonecube(bone).SetMaterial(TVcore.bmat)
         bonecube(bone).SetAlphaTest(True)
-        bonecube(bone).SetBlendingMode(1)
-        bonecube(bone).SetLightingMode(2, 2, 2)
+        bonecube(bone).SetBlendingMode(CONST_TV_BLENDINGMODE.TV_BLEND_ALPHA)
+        bonecube(bone).SetLightingMode(CONST_TV_LIGHTINGMODE.TV_LIGHTING_MANAGED, 2, 2)
         bonecube(bone).Enable(False)
         bonecube(bone).SetOverlay(True)
     End Sub
@@ -215,8 +215,8 @@ Public Class things
         basebone.CreateSphere(7)
         basebone.SetMaterial(TVcore.blue)
         basebone.SetAlphaTest(True)
-        basebone.SetBlendingMode(1)
-        basebone.SetLightingMode(2, 2, 2)
+        basebone.SetBlendingMode(CONST_TV_BLENDINGMODE.TV_BLEND_ALPHA)
+        basebone.SetLightingMode(CONST_TV_LIGHTINGMODE.TV_LIGHTING_MANAGED, 2, 2)
         basebone.Enable(False)
         basebone.SetOverlay(True)
     End Sub
