@@ -140,8 +140,8 @@ Public Class Cog
     End Sub
 
     Private Sub UpdateChildren()
-        For Each ct As Cog In Children
-            ct.Update()
+        For Each child As Cog In Children
+            child.Update()
         Next
     End Sub
 End Class
