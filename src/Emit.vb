@@ -174,8 +174,8 @@ Public Class Emit
             Update()
         End Set
     End Property
-    Public Sub MoveRelative(p As TV_3DVECTOR)
-        myCog.Move(p)
+    Public Sub MoveRelative(offset As TV_3DVECTOR)
+        myCog.Move(offset)
         Update()
     End Sub
     Public Sub ApplyEmit()
@@ -229,11 +229,11 @@ Public Class Emit
         eframes(1).fKey = lif / 5
         eframes(2).fKey = lif - (lif / 5)
         eframes(3).fKey = lif
-        Dim tempint As Integer = TextureFactory.LoadTexture(AppPath & "\DDS\particles\" & texture, texture, -1, -1, CONST_TV_COLORKEY.TV_COLORKEY_USE_ALPHA_CHANNEL)
+        Dim textureid As Integer = TextureFactory.LoadTexture(AppPath & "\DDS\particles\" & texture, texture, -1, -1, CONST_TV_COLORKEY.TV_COLORKEY_USE_ALPHA_CHANNEL)
         I = partie.CreateEmitter(CONST_TV_EMITTERTYPE.TV_EMITTER_BILLBOARD, max)
         ' tempsc still holds the last keyframe size here, so the billboard size comes from the
         ' fourth size box.
-        partie.SetBillboard(I, tempint, tempsc, tempsc)
+        partie.SetBillboard(I, textureid, tempsc, tempsc)
         partie.SetEmitterPosition(I, p)
         partie.SetEmitterDirection(I, True, d, r)
         partie.SetEmitterPower(I, pow, lif)
@@ -308,80 +308,80 @@ Public Class Emit
     ''' change together. A texture name containing ':' would shift every later field.
     ''' </summary>
     Public Function saveemmiter() As String
-        Dim tempstring As String
+        Dim line As String
         Dim tempcol As TV_COLOR
-        tempstring = texture & ":"
-        tempstring = tempstring & (surf) & ":"
-        tempstring = tempstring & (loo) & ":"
-        tempstring = tempstring & (rad) & ":"
-        tempstring = tempstring & (lif) & ":"
-        tempstring = tempstring & (spe) & ":"
-        tempstring = tempstring & (wei) & ":"
-        tempstring = tempstring & (d.x) & ":" & d.y & ":" & d.z & ":"
-        tempstring = tempstring & (r.x) & ":" & r.y & ":" & r.z & ":"
-        tempstring = tempstring & (pow) & ":"
+        line = texture & ":"
+        line = line & (surf) & ":"
+        line = line & (loo) & ":"
+        line = line & (rad) & ":"
+        line = line & (lif) & ":"
+        line = line & (spe) & ":"
+        line = line & (wei) & ":"
+        line = line & (d.x) & ":" & d.y & ":" & d.z & ":"
+        line = line & (r.x) & ":" & r.y & ":" & r.z & ":"
+        line = line & (pow) & ":"
 
         tempcol = eframes(0).cColor
-        tempstring = tempstring & (tempcol.r) & ":" & tempcol.g & ":" & tempcol.b & ":"
+        line = line & (tempcol.r) & ":" & tempcol.g & ":" & tempcol.b & ":"
         tempcol = eframes(1).cColor
-        tempstring = tempstring & (tempcol.r) & ":" & tempcol.g & ":" & tempcol.b & ":"
+        line = line & (tempcol.r) & ":" & tempcol.g & ":" & tempcol.b & ":"
         tempcol = eframes(2).cColor
-        tempstring = tempstring & (tempcol.r) & ":" & tempcol.g & ":" & tempcol.b & ":"
+        line = line & (tempcol.r) & ":" & tempcol.g & ":" & tempcol.b & ":"
         tempcol = eframes(3).cColor
-        tempstring = tempstring & (tempcol.r) & ":" & tempcol.g & ":" & tempcol.b & ":"
+        line = line & (tempcol.r) & ":" & tempcol.g & ":" & tempcol.b & ":"
 
-        tempstring = tempstring & (eframes(0).fSize.x) & ":"
-        tempstring = tempstring & (eframes(1).fSize.x) & ":"
-        tempstring = tempstring & (eframes(2).fSize.x) & ":"
-        tempstring = tempstring & (eframes(3).fSize.x) & ":"
-        tempstring = tempstring & (max) & ":"
+        line = line & (eframes(0).fSize.x) & ":"
+        line = line & (eframes(1).fSize.x) & ":"
+        line = line & (eframes(2).fSize.x) & ":"
+        line = line & (eframes(3).fSize.x) & ":"
+        line = line & (max) & ":"
         ' The position is the last field and has no trailing colon. This keeps the split count at
         ' 34.
-        tempstring = tempstring & (p.x) & ":" & p.y & ":" & p.z
+        line = line & (p.x) & ":" & p.y & ":" & p.z
 
 
-        Return tempstring
+        Return line
 
     End Function
-    Public Sub loademmiter(ByVal loader As String)
-        Dim loadstring() As String
+    Public Sub loademmiter(ByVal line As String)
+        Dim fields() As String
         ' Every index up to 33 is read, so a line with fewer fields throws.
-        loadstring = loader.Split(CChar(":"))
-        texture = loadstring(0)
-        surf = CBool(loadstring(1))
-        loo = CBool(loadstring(2))
-        rad = CSng(loadstring(3))
-        lif = CSng(loadstring(4))
-        spe = CSng(loadstring(5))
-        wei = CSng(loadstring(6))
-        d = globals.Vector3(CSng(loadstring(7)), CSng(loadstring(8)), CSng(loadstring(9)))
-        r = globals.Vector3(CSng(loadstring(10)), CSng(loadstring(11)), CSng(loadstring(12)))
-        pow = CSng(loadstring(13))
-        eframes(0).cColor = globals.TVColor(CSng(loadstring(14)), CSng(loadstring(15)), CSng(loadstring(16)), 0)
-        eframes(1).cColor = globals.TVColor(CSng(loadstring(17)), CSng(loadstring(18)), CSng(loadstring(19)), 1)
-        eframes(2).cColor = globals.TVColor(CSng(loadstring(20)), CSng(loadstring(21)), CSng(loadstring(22)), 1)
-        eframes(3).cColor = globals.TVColor(CSng(loadstring(23)), CSng(loadstring(24)), CSng(loadstring(25)), 0)
-        Dim tempsc As Single = CSng(loadstring(26))
+        fields = line.Split(CChar(":"))
+        texture = fields(0)
+        surf = CBool(fields(1))
+        loo = CBool(fields(2))
+        rad = CSng(fields(3))
+        lif = CSng(fields(4))
+        spe = CSng(fields(5))
+        wei = CSng(fields(6))
+        d = globals.Vector3(CSng(fields(7)), CSng(fields(8)), CSng(fields(9)))
+        r = globals.Vector3(CSng(fields(10)), CSng(fields(11)), CSng(fields(12)))
+        pow = CSng(fields(13))
+        eframes(0).cColor = globals.TVColor(CSng(fields(14)), CSng(fields(15)), CSng(fields(16)), 0)
+        eframes(1).cColor = globals.TVColor(CSng(fields(17)), CSng(fields(18)), CSng(fields(19)), 1)
+        eframes(2).cColor = globals.TVColor(CSng(fields(20)), CSng(fields(21)), CSng(fields(22)), 1)
+        eframes(3).cColor = globals.TVColor(CSng(fields(23)), CSng(fields(24)), CSng(fields(25)), 0)
+        Dim tempsc As Single = CSng(fields(26))
         eframes(0).fSize = globals.Vector3(tempsc, tempsc, tempsc)
-        tempsc = CSng(loadstring(27))
+        tempsc = CSng(fields(27))
         eframes(1).fSize = globals.Vector3(tempsc, tempsc, tempsc)
-        tempsc = CSng(loadstring(28))
+        tempsc = CSng(fields(28))
         eframes(2).fSize = globals.Vector3(tempsc, tempsc, tempsc)
-        tempsc = CSng(loadstring(29))
+        tempsc = CSng(fields(29))
         eframes(3).fSize = globals.Vector3(tempsc, tempsc, tempsc)
         ' The saved max particle count is read from field 30, after the sizes and before the
         ' position, so its place differs from the order of the form.
-        max = CSng(max & loadstring(30))
-        p = globals.Vector3(CSng(loadstring(31)), CSng(loadstring(32)), CSng(loadstring(33)))
+        max = CSng(max & fields(30))
+        p = globals.Vector3(CSng(fields(31)), CSng(fields(32)), CSng(fields(33)))
         eframes(0).fKey = 0
         eframes(1).fKey = lif / 5
         eframes(2).fKey = lif - (lif / 5)
         eframes(3).fKey = lif
-        Dim tempint As Integer = TextureFactory.LoadTexture(AppPath & "\DDS\particles\" & texture, texture, -1, -1, CONST_TV_COLORKEY.TV_COLORKEY_USE_ALPHA_CHANNEL)
+        Dim textureid As Integer = TextureFactory.LoadTexture(AppPath & "\DDS\particles\" & texture, texture, -1, -1, CONST_TV_COLORKEY.TV_COLORKEY_USE_ALPHA_CHANNEL)
 
         I = partie.CreateEmitter(CONST_TV_EMITTERTYPE.TV_EMITTER_BILLBOARD, max)
         ' As in ApplyEmit, the billboard size is the last keyframe size, from field 29.
-        partie.SetBillboard(I, tempint, tempsc, tempsc)
+        partie.SetBillboard(I, textureid, tempsc, tempsc)
         partie.SetEmitterPosition(I, p)
         partie.SetEmitterDirection(I, True, d, r)
         partie.SetEmitterPower(I, pow, lif)
