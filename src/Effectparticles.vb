@@ -33,8 +33,8 @@ Module Effectparticles
         If stuff.downed And Not selectedparticle = Nothing And Particles.ContainsKey(selectedparticle) And Not stuff.action = "" Then
             ' Drag distance is scaled by zoom, for example 100 px at zzoom 100 gives 100 * 1 / 50
             ' = 2 units.
-            Dim step2 As Single = CType((Input.tmpMouseX - stuff.stx) * (Input.zzoom / 100) / 50, Single)
-            Dim step3 As Single = CType((Input.tmpMouseY - stuff.sty) * (Input.zzoom / 100) / 50, Single)
+            Dim dragx As Single = CType((Input.tmpMouseX - stuff.stx) * (Input.zzoom / 100) / 50, Single)
+            Dim dragy As Single = CType((Input.tmpMouseY - stuff.sty) * (Input.zzoom / 100) / 50, Single)
             ' Rotation uses the raw pixel distance, not zoom-scaled.
             Dim vstep As Single = (Input.tmpMouseX - stuff.stx)
             ' Each frame restores the pose saved at mouse-down and then applies the whole offset
@@ -43,26 +43,26 @@ Module Effectparticles
             If Not Animation.islocked Then
                 Select Case stuff.action
                     Case "x"
-                        Dim p As TV_3DVECTOR = Maker.TVcore.globals.Vector3(step2, 0, 0)
+                        Dim p As TV_3DVECTOR = Maker.TVcore.globals.Vector3(dragx, 0, 0)
                         PositionSelectedParticle(p)
                     Case "y"
-                        Dim p As TV_3DVECTOR = Maker.TVcore.globals.Vector3(0, step2, 0)
+                        Dim p As TV_3DVECTOR = Maker.TVcore.globals.Vector3(0, dragx, 0)
                         PositionSelectedParticle(p)
                     Case "z"
-                        Dim p As TV_3DVECTOR = Maker.TVcore.globals.Vector3(0, 0, step2)
+                        Dim p As TV_3DVECTOR = Maker.TVcore.globals.Vector3(0, 0, dragx)
                         PositionSelectedParticle(p)
                     Case "csx"
-                        Dim p As TV_3DQUATERNION = stuff.Rotateify(Maker.TVcore.globals.Vector3(vstep, 0, 0))
-                        RotateSelectedParticle(p)
+                        Dim q As TV_3DQUATERNION = stuff.Rotateify(Maker.TVcore.globals.Vector3(vstep, 0, 0))
+                        RotateSelectedParticle(q)
                     Case "csy"
-                        Dim p As TV_3DQUATERNION = stuff.Rotateify(Maker.TVcore.globals.Vector3(0, vstep, 0))
-                        RotateSelectedParticle(p)
+                        Dim q As TV_3DQUATERNION = stuff.Rotateify(Maker.TVcore.globals.Vector3(0, vstep, 0))
+                        RotateSelectedParticle(q)
                     Case "csz"
-                        Dim p As TV_3DQUATERNION = stuff.Rotateify(Maker.TVcore.globals.Vector3(0, 0, vstep))
+                        Dim q As TV_3DQUATERNION = stuff.Rotateify(Maker.TVcore.globals.Vector3(0, 0, vstep))
                         If vstep > 0 Then
                             Dim a As Integer = 0
                         End If
-                        RotateSelectedParticle(p)
+                        RotateSelectedParticle(q)
                 End Select
             End If
         End If
@@ -93,16 +93,16 @@ Module Effectparticles
                 ' Holding the button on an emitter for more than 50 calls, with no axis action,
                 ' starts a surface slide.
                 If stuff.holdcount > 50 And stuff.action = "" Then
-                    Dim tmp As Integer = Val(TVcore.CollisionResult.GetCollisionMesh.GetMeshName)
-                    If Particles.ContainsKey(tmp) Then
+                    Dim picked As Integer = Val(TVcore.CollisionResult.GetCollisionMesh.GetMeshName)
+                    If Particles.ContainsKey(picked) Then
                         If TVcore.InputEngine.IsKeyPressed(CONST_TV_KEY.TV_KEY_LEFTCONTROL) Then
-                            selectparticle(tmp)
-                            Particles(tmp).Dissconnect()
+                            selectparticle(picked)
+                            Particles(picked).Dissconnect()
                             stuff.holdcount = 0
                             startParticleSlide()
                         Else
-                            selectparticle(tmp)
-                            Particles(tmp).Dissconnect()
+                            selectparticle(picked)
+                            Particles(picked).Dissconnect()
                             stuff.holdcount = 0
                             startParticleSlide()
                         End If
@@ -119,7 +119,7 @@ Module Effectparticles
 
         End If
 
-        If Input.iskeyup(211) Then
+        If Input.iskeyup(CONST_TV_KEY.TV_KEY_DELETE) Then
             If Particles.ContainsKey(selectedparticle) Then
                 Particles(selectedparticle).Destroy()
             End If
@@ -189,10 +189,10 @@ Module Effectparticles
                     ' The ground is enabled only for this pick so it can be hit, and the selection
                     ' sphere is hidden so the pick passes through it.
                     monsterstuff.groundobject.Enable(True)
-                    Dim a As Boolean = stuff.msphere.Visable
+                    Dim wasvisible As Boolean = stuff.msphere.Visable
                     stuff.msphere.Visable = False
                     TVcore.CollisionResult = TVcore.Scene.MousePick(Input.tmpMouseX, Input.tmpMouseY, 9, 3)
-                    stuff.msphere.Visable = a
+                    stuff.msphere.Visable = wasvisible
 
 
                     monsterstuff.groundobject.Enable(False)
