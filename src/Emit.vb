@@ -13,7 +13,7 @@ Public Class Emit
     Public eframes(3) As TV_PARTICLE_KEYFRAME
     Public I As Integer
     Public Index As Integer
-    Dim d, p, r As TV_3DVECTOR
+    Dim direction, emitterpos, randomness As TV_3DVECTOR
     Public pow, rad, wei, lif, max, spe As Single
     Public emesh As TVMesh
     Public pnode As TVNode
@@ -194,8 +194,8 @@ Public Class Emit
         ' typed in the form therefore pulls particles down. GetEmit negates it back, and the save
         ' line keeps the stored sign.
         wei = -Val(MakerDisplay.TextBox12.Text)
-        d = globals.Vector3(Val(MakerDisplay.TextBox21.Text), Val(MakerDisplay.TextBox20.Text), Val(MakerDisplay.TextBox19.Text))
-        r = globals.Vector3(Val(MakerDisplay.TextBox25.Text), Val(MakerDisplay.TextBox24.Text), Val(MakerDisplay.TextBox23.Text))
+        direction = globals.Vector3(Val(MakerDisplay.TextBox21.Text), Val(MakerDisplay.TextBox20.Text), Val(MakerDisplay.TextBox19.Text))
+        randomness = globals.Vector3(Val(MakerDisplay.TextBox25.Text), Val(MakerDisplay.TextBox24.Text), Val(MakerDisplay.TextBox23.Text))
         pow = MakerDisplay.TextBox22.Text
         With eframes(0)
             ' Form colours (0–255) are divided by 255 to give the 0–1 range. Alpha is fixed per
@@ -234,8 +234,8 @@ Public Class Emit
         ' tempsc still holds the last keyframe size here, so the billboard size comes from the
         ' fourth size box.
         partie.SetBillboard(I, textureid, tempsc, tempsc)
-        partie.SetEmitterPosition(I, p)
-        partie.SetEmitterDirection(I, True, d, r)
+        partie.SetEmitterPosition(I, emitterpos)
+        partie.SetEmitterDirection(I, True, direction, randomness)
         partie.SetEmitterPower(I, pow, lif)
         partie.SetEmitterSpeed(I, spe)
         partie.SetEmitterLooping(I, loo)
@@ -259,12 +259,12 @@ Public Class Emit
         MakerDisplay.TextBox14.Text = max
         MakerDisplay.TextBox15.Text = spe
         MakerDisplay.TextBox12.Text = -wei
-        MakerDisplay.TextBox21.Text = d.x
-        MakerDisplay.TextBox20.Text = d.y
-        MakerDisplay.TextBox19.Text = d.z
-        MakerDisplay.TextBox25.Text = r.x
-        MakerDisplay.TextBox24.Text = r.y
-        MakerDisplay.TextBox23.Text = r.z
+        MakerDisplay.TextBox21.Text = direction.x
+        MakerDisplay.TextBox20.Text = direction.y
+        MakerDisplay.TextBox19.Text = direction.z
+        MakerDisplay.TextBox25.Text = randomness.x
+        MakerDisplay.TextBox24.Text = randomness.y
+        MakerDisplay.TextBox23.Text = randomness.z
         MakerDisplay.TextBox22.Text = pow
         Dim tempcol As TV_COLOR = eframes(0).cColor
         ' The picture boxes are always opaque, since keyframe alpha is not shown in the form.
@@ -317,8 +317,8 @@ Public Class Emit
         line = line & (lif) & ":"
         line = line & (spe) & ":"
         line = line & (wei) & ":"
-        line = line & (d.x) & ":" & d.y & ":" & d.z & ":"
-        line = line & (r.x) & ":" & r.y & ":" & r.z & ":"
+        line = line & (direction.x) & ":" & direction.y & ":" & direction.z & ":"
+        line = line & (randomness.x) & ":" & randomness.y & ":" & randomness.z & ":"
         line = line & (pow) & ":"
 
         tempcol = eframes(0).cColor
@@ -337,7 +337,7 @@ Public Class Emit
         line = line & (max) & ":"
         ' The position is the last field and has no trailing colon. This keeps the split count at
         ' 34.
-        line = line & (p.x) & ":" & p.y & ":" & p.z
+        line = line & (emitterpos.x) & ":" & emitterpos.y & ":" & emitterpos.z
 
 
         Return line
@@ -354,8 +354,8 @@ Public Class Emit
         lif = CSng(fields(4))
         spe = CSng(fields(5))
         wei = CSng(fields(6))
-        d = globals.Vector3(CSng(fields(7)), CSng(fields(8)), CSng(fields(9)))
-        r = globals.Vector3(CSng(fields(10)), CSng(fields(11)), CSng(fields(12)))
+        direction = globals.Vector3(CSng(fields(7)), CSng(fields(8)), CSng(fields(9)))
+        randomness = globals.Vector3(CSng(fields(10)), CSng(fields(11)), CSng(fields(12)))
         pow = CSng(fields(13))
         eframes(0).cColor = globals.TVColor(CSng(fields(14)), CSng(fields(15)), CSng(fields(16)), 0)
         eframes(1).cColor = globals.TVColor(CSng(fields(17)), CSng(fields(18)), CSng(fields(19)), 1)
@@ -372,7 +372,7 @@ Public Class Emit
         ' The saved max particle count is read from field 30, after the sizes and before the
         ' position, so its place differs from the order of the form.
         max = CSng(max & fields(30))
-        p = globals.Vector3(CSng(fields(31)), CSng(fields(32)), CSng(fields(33)))
+        emitterpos = globals.Vector3(CSng(fields(31)), CSng(fields(32)), CSng(fields(33)))
         eframes(0).fKey = 0
         eframes(1).fKey = lif / 5
         eframes(2).fKey = lif - (lif / 5)
@@ -382,8 +382,8 @@ Public Class Emit
         I = partie.CreateEmitter(CONST_TV_EMITTERTYPE.TV_EMITTER_BILLBOARD, max)
         ' As in ApplyEmit, the billboard size is the last keyframe size, from field 29.
         partie.SetBillboard(I, textureid, tempsc, tempsc)
-        partie.SetEmitterPosition(I, p)
-        partie.SetEmitterDirection(I, True, d, r)
+        partie.SetEmitterPosition(I, emitterpos)
+        partie.SetEmitterDirection(I, True, direction, randomness)
         partie.SetEmitterPower(I, pow, lif)
         partie.SetEmitterSpeed(I, spe)
         partie.SetEmitterLooping(I, loo)
