@@ -72,11 +72,11 @@ Module savenload
         ' This count covers the parts from both passes below, not just the opaque ones.
         saveText = saveText + monsterstuff.Objects.Count.ToString + vbCrLf
 
-        Dim coloursOnly As Boolean
+        Dim monsterfile As Boolean
 
         ' Only Monster files pass True to savemat.
         If Loader.FileType = "Monster" Then
-            coloursOnly = True
+            monsterfile = True
         End If
 
         Dim laterParts As New List(Of things)
@@ -111,7 +111,7 @@ Module savenload
 
                 saveText = saveText + part.Value.filename + vbCrLf
 
-                saveText = saveText + part.Value.savemat(coloursOnly) + vbCrLf
+                saveText = saveText + part.Value.savemat(monsterfile) + vbCrLf
 
                 texInfo = TVcore.TextureFactory.GetTextureInfo(part.Value.Texture)
 
@@ -175,7 +175,7 @@ Module savenload
             saveText = saveText + part.Parent.ToString + vbCrLf
 
             saveText = saveText + part.filename + vbCrLf
-            saveText = saveText + part.savemat(coloursOnly) + vbCrLf
+            saveText = saveText + part.savemat(monsterfile) + vbCrLf
 
             texInfo = TVcore.TextureFactory.GetTextureInfo(part.Texture)
             textureName = texInfo.Name
