@@ -118,7 +118,7 @@ Module Egads
     Public Sub LoadfromString(ByVal str As String)
         Dim data As String = ""
         Dim Dosave As Boolean
-        Dim dosave2 As Boolean
+        Dim dosavesound As Boolean
         Dim sounddata As String = ""
         Dim reader As System.IO.StringReader
 
@@ -132,14 +132,14 @@ Module Egads
             If Dosave = False Then
                 If txt.StartsWith("StartData") Then
                     Dosave = True
-                    dosave2 = False
+                    dosavesound = False
                 End If
             Else
                 data = data & txt & vbCrLf
             End If
-            If dosave2 = False Then
+            If dosavesound = False Then
                 If txt.StartsWith("SoundData") Then
-                    dosave2 = True
+                    dosavesound = True
                 End If
             Else
                 sounddata = sounddata & txt & vbCrLf
