@@ -107,11 +107,7 @@ Module Sound
     ''' Always returns "none".
     ''' </summary>
     Function soundtostring() As String
-        Dim bark As String
-
-        bark = "none"
-
-        Return bark
+        Return "none"
     End Function
 
     Sub stringtosound(ByVal str As String)
