@@ -155,9 +155,9 @@ Module Animation
     End Sub
     Sub AnimationInput()
 
-        Dim difx, dify, difz As Single
-        Dim tmd, skx, sky, skz As TV_3DVECTOR
-        Dim sssk, ssssk As TV_3DQUATERNION
+        Dim difx, dify, moveDistance As Single
+        Dim tmd, moveX, moveY, moveZ As TV_3DVECTOR
+        Dim yRotation, rotation As TV_3DQUATERNION
         If anidowned = True Then
 
             If msphere.connectid <> 0 Or msphere.connectedparticle <> 0 Then
@@ -165,7 +165,7 @@ Module Animation
                     ' Move distance grows with camera distance. For example, 100 pixels of drag at
                     ' zzoom 200 gives 100 * (200 / 100) / 50 = 4 units. Rotation uses the raw
                     ' pixel offset in difx instead.
-                    difz = (tmpMouseX - stuff.stx) * (zzoom / 100) / 50
+                    moveDistance = (tmpMouseX - stuff.stx) * (zzoom / 100) / 50
                     dify = (tmpMouseY - stuff.sty) * (zzoom / 100) / 50
                     difx = tmpMouseX - stuff.stx
                     ' The drag offset is always measured from the drag start point (stx, sty), so
@@ -180,60 +180,60 @@ Module Animation
 
                     ' Holding left shift skips the move but not the reset above, so the part stays
                     ' at its drag-start pose for this update.
-                    If InputEngine.IsKeyPressed(CONST_TV_KEY.TV_KEY_LEFTSHIFT) Then GoTo blah
+                    If InputEngine.IsKeyPressed(CONST_TV_KEY.TV_KEY_LEFTSHIFT) Then GoTo afterDragMove
                     Select Case action
 
                         Case "x"
-                            skx = globals.Vector3(difz, 0, 0)
+                            moveX = globals.Vector3(moveDistance, 0, 0)
 
                             If msphere.connectedparticle = 0 Then
-                                stuff.PositionSelected(skx)
-                            Else : Effectparticles.PositionSelectedParticle(skx)
+                                stuff.PositionSelected(moveX)
+                            Else : Effectparticles.PositionSelectedParticle(moveX)
                             End If
 
                         Case "y"
 
-                            sky = globals.Vector3(0, difz, 0)
+                            moveY = globals.Vector3(0, moveDistance, 0)
 
                             If msphere.connectedparticle = 0 Then
-                                stuff.PositionSelected(sky)
-                            Else : Effectparticles.PositionSelectedParticle(sky)
+                                stuff.PositionSelected(moveY)
+                            Else : Effectparticles.PositionSelectedParticle(moveY)
                             End If
 
                         Case "z"
 
-                            skz = globals.Vector3(0, 0, difz)
+                            moveZ = globals.Vector3(0, 0, moveDistance)
                             If msphere.connectedparticle = 0 Then
-                                stuff.PositionSelected(skz)
-                            Else : Effectparticles.PositionSelectedParticle(skz)
+                                stuff.PositionSelected(moveZ)
+                            Else : Effectparticles.PositionSelectedParticle(moveZ)
                             End If
 
                         Case "csx"
 
-                            ssssk = stuff.Rotateify(globals.Vector3(difx, 0, 0))
+                            rotation = stuff.Rotateify(globals.Vector3(difx, 0, 0))
                             If msphere.connectedparticle = 0 Then
-                                stuff.RotateSelected(ssssk)
-                            Else : Effectparticles.RotateSelectedParticle(ssssk)
+                                stuff.RotateSelected(rotation)
+                            Else : Effectparticles.RotateSelectedParticle(rotation)
                             End If
 
                         Case "csy"
-                            sssk = stuff.Rotateify(globals.Vector3(0, difx, 0))
+                            yRotation = stuff.Rotateify(globals.Vector3(0, difx, 0))
                             If msphere.connectedparticle = 0 Then
-                                stuff.RotateSelected(sssk)
-                            Else : Effectparticles.RotateSelectedParticle(sssk)
+                                stuff.RotateSelected(yRotation)
+                            Else : Effectparticles.RotateSelectedParticle(yRotation)
                             End If
                         Case "csz"
-                            ssssk = stuff.Rotateify(globals.Vector3(0, 0, difx))
+                            rotation = stuff.Rotateify(globals.Vector3(0, 0, difx))
                             If msphere.connectedparticle = 0 Then
-                                stuff.RotateSelected(ssssk)
-                            Else : Effectparticles.RotateSelectedParticle(ssssk)
+                                stuff.RotateSelected(rotation)
+                            Else : Effectparticles.RotateSelectedParticle(rotation)
                             End If
                     End Select
                 End If
 
             End If
         End If
-blah:
+afterDragMove:
 
         If button1 And onscreen = True And anidowned = False Then
 
@@ -252,13 +252,13 @@ blah:
                 If CollisionResult.GetCollisionObjectType = CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH Then
                     stuff.stx = tmpMouseX
                     stuff.sty = tmpMouseY
-                    Dim lk As String
-                    lk = CollisionResult.GetCollisionMesh.GetMeshName
+                    Dim hitName As String
+                    hitName = CollisionResult.GetCollisionMesh.GetMeshName
                     ' Only a hit mesh whose name is not a particle key starts a drag. Its name
                     ' becomes the action matched by the Select Case above.
-                    If Effectparticles.Particles.ContainsKey(Val(lk)) = False Then
+                    If Effectparticles.Particles.ContainsKey(Val(hitName)) = False Then
                         anidowned = True
-                        stuff.action = lk
+                        stuff.action = hitName
                         ' setbase records the drag-start pose that restoreBase returns to on every
                         ' update.
                         If monsterstuff.Objects.ContainsKey(stuff.msphere.connectid) Then
@@ -276,24 +276,24 @@ blah:
             SetFrame(CurrentFrame)
             If Not anidowned Then
 
-                Dim wss As Boolean = stuff.msphere.Visable
+                Dim wasVisible As Boolean = stuff.msphere.Visable
                 ' The gizmo sphere is hidden only for this pick so the click reaches the actor or
                 ' emitter behind it. Its earlier visibility is restored afterwards.
                 stuff.msphere.Visable = False
                 CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, 9, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
-                stuff.msphere.Visable = wss
+                stuff.msphere.Visable = wasVisible
                 If CollisionResult.IsCollision Then
                     If CollisionResult.GetCollisionObjectType = CONST_TV_OBJECT_TYPE.TV_OBJECT_ACTOR Then
-                        Dim sl As Integer
-                        sl = Val(CollisionResult.GetCollisionActor.GetName)
+                        Dim actorId As Integer
+                        actorId = Val(CollisionResult.GetCollisionActor.GetName)
 
-                        If monsterstuff.Objects.ContainsKey(sl) Then
+                        If monsterstuff.Objects.ContainsKey(actorId) Then
 
-                            selectobject(sl)
+                            selectobject(actorId)
                         End If
-                    Else : Dim ok As Integer = Val(CollisionResult.GetCollisionMesh.GetMeshName)
-                        If Effectparticles.Particles.ContainsKey(ok) Then
-                            selectparticle(ok)
+                    Else : Dim particleId As Integer = Val(CollisionResult.GetCollisionMesh.GetMeshName)
+                        If Effectparticles.Particles.ContainsKey(particleId) Then
+                            selectparticle(particleId)
                         End If
                     End If
                 End If
