@@ -317,32 +317,32 @@ afterDragMove:
     ''' BaseFrame, not a copy.
     ''' </summary>
     Sub IntFrames()
-        Dim piw As Integer
-        For piw = 0 To 5
-            Frames(piw) = New MonsterFrame
-            Frames(piw).Index = piw
-            SetFrame(piw)
+        Dim frameIndex As Integer
+        For frameIndex = 0 To 5
+            Frames(frameIndex) = New MonsterFrame
+            Frames(frameIndex).Index = frameIndex
+            SetFrame(frameIndex)
         Next
         BaseFrame = New MonsterFrame
         BaseFrame.OinFrame.Clear()
         BaseFrame.PinFrame.Clear()
-        Dim wuha As KeyValuePair(Of Integer, things)
-        Dim tmpwa As PnQ
-        For Each wuha In monsterstuff.Objects
-            tmpwa = New PnQ
-            tmpwa.Quaternion = wuha.Value.Quaternion
-            tmpwa.Position = wuha.Value.Position
-            tmpwa.Scale = wuha.Value.A.GetScale
-            BaseFrame.OinFrame.Add(wuha.Key, tmpwa)
+        Dim part As KeyValuePair(Of Integer, things)
+        Dim partPose As PnQ
+        For Each part In monsterstuff.Objects
+            partPose = New PnQ
+            partPose.Quaternion = part.Value.Quaternion
+            partPose.Position = part.Value.Position
+            partPose.Scale = part.Value.A.GetScale
+            BaseFrame.OinFrame.Add(part.Key, partPose)
         Next
-        Dim deahe As KeyValuePair(Of Integer, Emit)
-        Dim i As PnQ
-        For Each deahe In Effectparticles.Particles
-            i = New PnQ
-            i.Quaternion = deahe.Value.Quaternion
-            i.Position = deahe.Value.Position
-            i.Scale = deahe.Value.emesh.GetScale
-            BaseFrame.PinFrame.Add(deahe.Key, i)
+        Dim emitter As KeyValuePair(Of Integer, Emit)
+        Dim emitterPose As PnQ
+        For Each emitter In Effectparticles.Particles
+            emitterPose = New PnQ
+            emitterPose.Quaternion = emitter.Value.Quaternion
+            emitterPose.Position = emitter.Value.Position
+            emitterPose.Scale = emitter.Value.emesh.GetScale
+            BaseFrame.PinFrame.Add(emitter.Key, emitterPose)
         Next
         Copyframe = BaseFrame
     End Sub
@@ -353,23 +353,23 @@ afterDragMove:
     Sub SetFrame(ByVal Num)
         Frames(Num).OinFrame.Clear()
         Frames(Num).PinFrame.Clear()
-        Dim wuha As KeyValuePair(Of Integer, things)
-        Dim tmpwa As PnQ
-        For Each wuha In monsterstuff.Objects
-            tmpwa = New PnQ
-            tmpwa.Quaternion = wuha.Value.Quaternion
-            tmpwa.Position = wuha.Value.Position
-            tmpwa.Scale = wuha.Value.A.GetScale
-            Frames(Num).OinFrame.Add(wuha.Key, tmpwa)
+        Dim part As KeyValuePair(Of Integer, things)
+        Dim partPose As PnQ
+        For Each part In monsterstuff.Objects
+            partPose = New PnQ
+            partPose.Quaternion = part.Value.Quaternion
+            partPose.Position = part.Value.Position
+            partPose.Scale = part.Value.A.GetScale
+            Frames(Num).OinFrame.Add(part.Key, partPose)
         Next
-        Dim deahe As KeyValuePair(Of Integer, Emit)
-        Dim i As PnQ
-        For Each deahe In Effectparticles.Particles
-            i = New PnQ
-            i.Quaternion = deahe.Value.Quaternion
-            i.Position = deahe.Value.Position
-            i.Scale = deahe.Value.emesh.GetScale
-            Frames(Num).PinFrame.Add(deahe.Key, i)
+        Dim emitter As KeyValuePair(Of Integer, Emit)
+        Dim emitterPose As PnQ
+        For Each emitter In Effectparticles.Particles
+            emitterPose = New PnQ
+            emitterPose.Quaternion = emitter.Value.Quaternion
+            emitterPose.Position = emitter.Value.Position
+            emitterPose.Scale = emitter.Value.emesh.GetScale
+            Frames(Num).PinFrame.Add(emitter.Key, emitterPose)
         Next
         Frames(Num).Speed = MakerDisplay.TrackBar4.Value
         Frames(Num).soundtomake = MakerDisplay.ComboBox3.SelectedItem
@@ -379,22 +379,22 @@ afterDragMove:
     ''' the frame must exist in Particles.
     ''' </summary>
     Sub getFrame(ByVal num)
-        Dim wuha As KeyValuePair(Of Integer, PnQ)
-        For Each wuha In Frames(num).OinFrame
-            If monsterstuff.Objects.ContainsKey(wuha.Key) Then
-                monsterstuff.Objects(wuha.Key).Quaternion = wuha.Value.Quaternion
-                monsterstuff.Objects(wuha.Key).Position = wuha.Value.Position
-                monsterstuff.Objects(wuha.Key).A.SetScale(wuha.Value.Scale.x, wuha.Value.Scale.y, wuha.Value.Scale.z)
+        Dim partPose As KeyValuePair(Of Integer, PnQ)
+        For Each partPose In Frames(num).OinFrame
+            If monsterstuff.Objects.ContainsKey(partPose.Key) Then
+                monsterstuff.Objects(partPose.Key).Quaternion = partPose.Value.Quaternion
+                monsterstuff.Objects(partPose.Key).Position = partPose.Value.Position
+                monsterstuff.Objects(partPose.Key).A.SetScale(partPose.Value.Scale.x, partPose.Value.Scale.y, partPose.Value.Scale.z)
                 ' Re-basing each part makes the next drag start from the loaded pose.
-                monsterstuff.Objects(wuha.Key).setbase()
+                monsterstuff.Objects(partPose.Key).setbase()
             End If
         Next
-        Dim deahe As KeyValuePair(Of Integer, PnQ)
-        For Each deahe In Frames(num).PinFrame
-            Effectparticles.Particles(deahe.Key).Quaternion = deahe.Value.Quaternion
-            Effectparticles.Particles(deahe.Key).Position = deahe.Value.Position
-            Effectparticles.Particles(deahe.Key).emesh.SetScale(deahe.Value.Scale.x, deahe.Value.Scale.y, deahe.Value.Scale.z)
-            Effectparticles.Particles(deahe.Key).SetBase()
+        Dim emitterPose As KeyValuePair(Of Integer, PnQ)
+        For Each emitterPose In Frames(num).PinFrame
+            Effectparticles.Particles(emitterPose.Key).Quaternion = emitterPose.Value.Quaternion
+            Effectparticles.Particles(emitterPose.Key).Position = emitterPose.Value.Position
+            Effectparticles.Particles(emitterPose.Key).emesh.SetScale(emitterPose.Value.Scale.x, emitterPose.Value.Scale.y, emitterPose.Value.Scale.z)
+            Effectparticles.Particles(emitterPose.Key).SetBase()
         Next
 
         ' TrackBar throws if Speed is outside its Minimum to Maximum range.
