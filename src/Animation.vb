@@ -563,25 +563,25 @@ skip:
     ''' in Frames(f2).OinFrame, because the SortedList indexer throws on a missing key.
     ''' </summary>
     Sub GetFrameLerp(ByVal f1 As Integer, ByVal f2 As Integer, ByVal l As Single)
-        Dim wuha As KeyValuePair(Of Integer, PnQ)
-        Dim ttc As Single
+        Dim partPose As KeyValuePair(Of Integer, PnQ)
+        Dim dotProduct As Single
         Dim qMatrix As TV_3DMATRIX
         Dim tp, resultpos As TV_3DVECTOR
         Dim q1, q2 As TV_3DQUATERNION
         Dim ts As TV_3DVECTOR
         Dim tiquat As TV_3DQUATERNION
-        Dim tinpos As TV_3DVECTOR
+        Dim resultscale As TV_3DVECTOR
         If l >= 1 Then
             Exit Sub
         End If
-        For Each wuha In Frames(f1).OinFrame
-            If monsterstuff.Objects.ContainsKey(wuha.Key) Then
-                tvMath.TVVec3Lerp(resultpos, wuha.Value.Position, Frames(f2).OinFrame(wuha.Key).Position, l)
-                monsterstuff.Objects(wuha.Key).mesh.SetPosition(resultpos.x, resultpos.y, resultpos.z)
-                tvMath.TVVec3Lerp(tinpos, wuha.Value.Scale, Frames(f2).OinFrame(wuha.Key).Scale, l)
-                q1 = wuha.Value.Quaternion
-                q2 = Frames(f2).OinFrame(wuha.Key).Quaternion
-                ttc = tvMath.TVQuaternionDot(q1, q2)
+        For Each partPose In Frames(f1).OinFrame
+            If monsterstuff.Objects.ContainsKey(partPose.Key) Then
+                tvMath.TVVec3Lerp(resultpos, partPose.Value.Position, Frames(f2).OinFrame(partPose.Key).Position, l)
+                monsterstuff.Objects(partPose.Key).mesh.SetPosition(resultpos.x, resultpos.y, resultpos.z)
+                tvMath.TVVec3Lerp(resultscale, partPose.Value.Scale, Frames(f2).OinFrame(partPose.Key).Scale, l)
+                q1 = partPose.Value.Quaternion
+                q2 = Frames(f2).OinFrame(partPose.Key).Quaternion
+                dotProduct = tvMath.TVQuaternionDot(q1, q2)
                 ' q and -q are the same rotation. Flipping q1 when the dot product is negative
                 ' makes the interpolation take the shorter way round.
                 If tvMath.TVQuaternionDot(q1, q2) < 0.0 Then
@@ -596,7 +596,7 @@ skip:
                 ' Halfway between (0,0,0,1) and (0,0,1,0) gives (0,0,0.5,0.5), which has length
                 ' about 0.707.
                 tvMath.TVQuaternionNormalize(q1, q1)
-                monsterstuff.Objects(wuha.Key).mesh.SetQuaternion(q1)
+                monsterstuff.Objects(partPose.Key).mesh.SetQuaternion(q1)
             End If
         Next
     End Sub
@@ -605,26 +605,26 @@ skip:
     ''' scale.
     ''' </summary>
     Sub GlobalGetFrameLerp(ByVal f1 As Integer, ByVal f2 As Integer, ByVal l As Single)
-        Dim wuha As KeyValuePair(Of Integer, PnQ)
-        Dim ttc As Single
+        Dim partPose As KeyValuePair(Of Integer, PnQ)
+        Dim dotProduct As Single
         Dim qMatrix As TV_3DMATRIX
         Dim tp, resultpos As TV_3DVECTOR
         Dim q1, q2 As TV_3DQUATERNION
         Dim ts As TV_3DVECTOR
         Dim tiquat As TV_3DQUATERNION
-        Dim tinpos As TV_3DVECTOR
+        Dim resultscale As TV_3DVECTOR
         If l >= 1 Then
             Exit Sub
         End If
-        For Each wuha In GlobalFrames(f1).OinFrame
-            If monsterstuff.Objects.ContainsKey(wuha.Key) Then
-                tvMath.TVVec3Lerp(resultpos, wuha.Value.Position, GlobalFrames(f2).OinFrame(wuha.Key).Position, l)
-                monsterstuff.Objects(wuha.Key).A.SetPosition(resultpos.x, resultpos.y, resultpos.z)
-                tvMath.TVVec3Lerp(tinpos, wuha.Value.Scale, GlobalFrames(f2).OinFrame(wuha.Key).Scale, l)
-                monsterstuff.Objects(wuha.Key).A.SetScale(tinpos.x, tinpos.y, tinpos.z)
-                q1 = wuha.Value.Quaternion
-                q2 = GlobalFrames(f2).OinFrame(wuha.Key).Quaternion
-                ttc = tvMath.TVQuaternionDot(q1, q2)
+        For Each partPose In GlobalFrames(f1).OinFrame
+            If monsterstuff.Objects.ContainsKey(partPose.Key) Then
+                tvMath.TVVec3Lerp(resultpos, partPose.Value.Position, GlobalFrames(f2).OinFrame(partPose.Key).Position, l)
+                monsterstuff.Objects(partPose.Key).A.SetPosition(resultpos.x, resultpos.y, resultpos.z)
+                tvMath.TVVec3Lerp(resultscale, partPose.Value.Scale, GlobalFrames(f2).OinFrame(partPose.Key).Scale, l)
+                monsterstuff.Objects(partPose.Key).A.SetScale(resultscale.x, resultscale.y, resultscale.z)
+                q1 = partPose.Value.Quaternion
+                q2 = GlobalFrames(f2).OinFrame(partPose.Key).Quaternion
+                dotProduct = tvMath.TVQuaternionDot(q1, q2)
                 If tvMath.TVQuaternionDot(q1, q2) < 0.0 Then
                     q1.x = -q1.x
                     q1.y = -q1.y
@@ -634,22 +634,22 @@ skip:
                 tvMath.TVQuaternionLerp(q1, q1, q2, l)
                 tvMath.TVMatrixRotationQuaternion(qMatrix, q1)
                 tvMath.TVQuaternionNormalize(q1, q1)
-                monsterstuff.Objects(wuha.Key).A.SetQuaternion(q1)
+                monsterstuff.Objects(partPose.Key).A.SetQuaternion(q1)
             End If
         Next
-        Dim deahe As KeyValuePair(Of Integer, PnQ)
-        For Each deahe In GlobalFrames(f1).PinFrame
+        Dim emitterPose As KeyValuePair(Of Integer, PnQ)
+        For Each emitterPose In GlobalFrames(f1).PinFrame
 
-            tiquat = deahe.Value.Quaternion
-            If tvMath.TVQuaternionDot(tiquat, GlobalFrames(f2).PinFrame(deahe.Key).Quaternion) < 0.0 Then
+            tiquat = emitterPose.Value.Quaternion
+            If tvMath.TVQuaternionDot(tiquat, GlobalFrames(f2).PinFrame(emitterPose.Key).Quaternion) < 0.0 Then
                 tvMath.TVQuaternionInverse(tiquat, tiquat)
             End If
-            tvMath.TVQuaternionLerp(tiquat, tiquat, GlobalFrames(f2).PinFrame(deahe.Key).Quaternion, l)
+            tvMath.TVQuaternionLerp(tiquat, tiquat, GlobalFrames(f2).PinFrame(emitterPose.Key).Quaternion, l)
 
-            Effectparticles.Particles(deahe.Key).Quaternion = tiquat
+            Effectparticles.Particles(emitterPose.Key).Quaternion = tiquat
 
-            tvMath.TVVec3Lerp(tp, deahe.Value.Position, GlobalFrames(f2).PinFrame(deahe.Key).Position, l)
-            Effectparticles.Particles(deahe.Key).Position = tp
+            tvMath.TVVec3Lerp(tp, emitterPose.Value.Position, GlobalFrames(f2).PinFrame(emitterPose.Key).Position, l)
+            Effectparticles.Particles(emitterPose.Key).Position = tp
 
         Next
     End Sub
