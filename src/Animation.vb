@@ -678,12 +678,12 @@ skip:
             Next
             ' Parents are attached in a second loop so that every parent's mesh already exists
             ' before any child attaches to it.
-            Dim blaba As KeyValuePair(Of Integer, things)
+            Dim part As KeyValuePair(Of Integer, things)
             Dim whatsmyparent As Integer
-            For Each blaba In monsterstuff.Objects
-                whatsmyparent = blaba.Value.Parent
+            For Each part In monsterstuff.Objects
+                whatsmyparent = part.Value.Parent
                 If monsterstuff.Objects.ContainsKey(whatsmyparent) Then
-                    blaba.Value.mesh.AttachTo(CONST_TV_NODETYPE.TV_NODETYPE_MESH, monsterstuff.Objects(whatsmyparent).mesh.GetIndex, 1, True, True)
+                    part.Value.mesh.AttachTo(CONST_TV_NODETYPE.TV_NODETYPE_MESH, monsterstuff.Objects(whatsmyparent).mesh.GetIndex, 1, True, True)
 
                 End If
 
@@ -772,23 +772,23 @@ skip:
     ''' the scene matches.
     ''' </summary>
     Sub QuaternionTrim()
-        Dim fd As KeyValuePair(Of Integer, things)
+        Dim part As KeyValuePair(Of Integer, things)
         Dim d As MonsterFrame
         Dim k As TV_3DQUATERNION
         Dim f As TV_3DVECTOR
         For Each d In Animation.Frames
-            For Each fd In monsterstuff.Objects
-                k = d.OinFrame(fd.Key).Quaternion
+            For Each part In monsterstuff.Objects
+                k = d.OinFrame(part.Key).Quaternion
                 k.x = Math.Round(k.x, 3)
                 k.y = Math.Round(k.y, 3)
                 k.z = Math.Round(k.z, 3)
                 k.w = Math.Round(k.w, 3)
-                d.OinFrame(fd.Key).Quaternion = k
-                f = d.OinFrame(fd.Key).Position
+                d.OinFrame(part.Key).Quaternion = k
+                f = d.OinFrame(part.Key).Position
                 f.x = Math.Round(f.x, 3)
                 f.y = Math.Round(f.y, 3)
                 f.z = Math.Round(f.z, 3)
-                d.OinFrame(fd.Key).Position = f
+                d.OinFrame(part.Key).Position = f
             Next
         Next
         getFrame(Animation.CurrentFrame)
@@ -863,9 +863,9 @@ skip:
     ''' Does not unlock, because checkanimationdata only ever locks.
     ''' </summary>
     Sub ClearAnimationData()
-        Dim blackysack As Integer
-        For blackysack = 0 To Loader.Anis.Length - 1
-            Loader.Anis(blackysack) = "none"
+        Dim slot As Integer
+        For slot = 0 To Loader.Anis.Length - 1
+            Loader.Anis(slot) = "none"
         Next
         Animation.checkanimationdata()
     End Sub
@@ -982,9 +982,9 @@ skip:
     ''' Each call adds another 30 to every frame's speed.
     ''' </summary>
     Sub repairspeed()
-        Dim ghj As Integer
-        For ghj = 0 To 5
-            Frames(ghj).Speed += 30
+        Dim frameIndex As Integer
+        For frameIndex = 0 To 5
+            Frames(frameIndex).Speed += 30
         Next
     End Sub
     ''' <summary>
