@@ -899,80 +899,80 @@ skip:
     ''' </summary>
     Sub SmoothAni()
         Dim NewFrames(5) As MonsterFrame
-        Dim wy, wy2, wy3, qw, qw2, qw3 As TV_3DQUATERNION
+        Dim thisQuat, wy2, wy3, qw, qw2, qw3 As TV_3DQUATERNION
         Dim pp, pp2, pp3, pp1 As TV_3DVECTOR
         Dim frr As Integer
-        Dim xx As MonsterFrame
-        Dim ghf As TV_3DQUATERNION
-        Dim placeholder As TV_3DQUATERNION
-        Dim twn, previous, nexxt As Integer
-        For twn = 0 To 5
-            xx = New MonsterFrame
+        Dim smoothedFrame As MonsterFrame
+        Dim neighbourQuat As TV_3DQUATERNION
+        Dim smoothedQuat As TV_3DQUATERNION
+        Dim frameIndex, previous, nexxt As Integer
+        For frameIndex = 0 To 5
+            smoothedFrame = New MonsterFrame
 
-            If twn = 0 Then
+            If frameIndex = 0 Then
                 previous = 5
-                nexxt = twn + 1
-            ElseIf twn = 5 Then
-                previous = twn - 1
+                nexxt = frameIndex + 1
+            ElseIf frameIndex = 5 Then
+                previous = frameIndex - 1
 
                 nexxt = 0
-            Else : previous = twn - 1
-                nexxt = twn + 1
+            Else : previous = frameIndex - 1
+                nexxt = frameIndex + 1
             End If
 
 
-            Dim baf As KeyValuePair(Of Integer, PnQ)
-            Dim tempframe As PnQ
+            Dim partPose As KeyValuePair(Of Integer, PnQ)
+            Dim smoothedPose As PnQ
             Dim q1, q2, q3, q4 As TV_3DQUATERNION
             Dim p1, p2, p3, p4 As TV_3DVECTOR
-            For Each baf In Frames(twn).OinFrame
-                tempframe = New PnQ
+            For Each partPose In Frames(frameIndex).OinFrame
+                smoothedPose = New PnQ
 
-                wy = Frames(twn).OinFrame(baf.Key).Quaternion
-                ghf = Frames(nexxt).OinFrame(baf.Key).Quaternion
-                tvMath.TVQuaternionLerp(qw, wy, ghf, 0.5)
-                ghf = Frames(previous).OinFrame(baf.Key).Quaternion
-                tvMath.TVQuaternionLerp(qw2, wy, ghf, 0.5)
-                tvMath.TVQuaternionLerp(placeholder, qw, qw2, 0.5)
-                tempframe.Quaternion = placeholder
-                pp1 = Frames(twn).OinFrame(baf.Key).Position
-                pp2 = Frames(nexxt).OinFrame(baf.Key).Position
+                thisQuat = Frames(frameIndex).OinFrame(partPose.Key).Quaternion
+                neighbourQuat = Frames(nexxt).OinFrame(partPose.Key).Quaternion
+                tvMath.TVQuaternionLerp(qw, thisQuat, neighbourQuat, 0.5)
+                neighbourQuat = Frames(previous).OinFrame(partPose.Key).Quaternion
+                tvMath.TVQuaternionLerp(qw2, thisQuat, neighbourQuat, 0.5)
+                tvMath.TVQuaternionLerp(smoothedQuat, qw, qw2, 0.5)
+                smoothedPose.Quaternion = smoothedQuat
+                pp1 = Frames(frameIndex).OinFrame(partPose.Key).Position
+                pp2 = Frames(nexxt).OinFrame(partPose.Key).Position
                 tvMath.TVVec3Lerp(pp, pp1, pp2, 0.5)
-                pp2 = Frames(previous).OinFrame(baf.Key).Position
+                pp2 = Frames(previous).OinFrame(partPose.Key).Position
                 tvMath.TVVec3Lerp(pp3, pp1, pp2, 0.5)
                 tvMath.TVVec3Lerp(p1, pp, pp3, 0.5)
-                tempframe.Position = p1
-                tempframe.Scale = Frames(twn).OinFrame(baf.Key).Scale
-                xx.OinFrame.Add(baf.Key, tempframe)
+                smoothedPose.Position = p1
+                smoothedPose.Scale = Frames(frameIndex).OinFrame(partPose.Key).Scale
+                smoothedFrame.OinFrame.Add(partPose.Key, smoothedPose)
             Next
-            Dim mmm As KeyValuePair(Of Integer, PnQ)
+            Dim emitterPose As KeyValuePair(Of Integer, PnQ)
 
-            For Each mmm In Frames(twn).PinFrame
-                tempframe = New PnQ
+            For Each emitterPose In Frames(frameIndex).PinFrame
+                smoothedPose = New PnQ
 
-                wy = Frames(twn).PinFrame(mmm.Key).Quaternion
-                ghf = Frames(nexxt).PinFrame(mmm.Key).Quaternion
-                tvMath.TVQuaternionLerp(qw, wy, ghf, 0.5)
-                ghf = Frames(previous).PinFrame(mmm.Key).Quaternion
-                tvMath.TVQuaternionLerp(qw2, wy, ghf, 0.5)
-                tvMath.TVQuaternionLerp(placeholder, qw, qw2, 0.5)
-                tempframe.Quaternion = placeholder
-                pp1 = Frames(twn).PinFrame(mmm.Key).Position
-                pp2 = Frames(nexxt).PinFrame(mmm.Key).Position
+                thisQuat = Frames(frameIndex).PinFrame(emitterPose.Key).Quaternion
+                neighbourQuat = Frames(nexxt).PinFrame(emitterPose.Key).Quaternion
+                tvMath.TVQuaternionLerp(qw, thisQuat, neighbourQuat, 0.5)
+                neighbourQuat = Frames(previous).PinFrame(emitterPose.Key).Quaternion
+                tvMath.TVQuaternionLerp(qw2, thisQuat, neighbourQuat, 0.5)
+                tvMath.TVQuaternionLerp(smoothedQuat, qw, qw2, 0.5)
+                smoothedPose.Quaternion = smoothedQuat
+                pp1 = Frames(frameIndex).PinFrame(emitterPose.Key).Position
+                pp2 = Frames(nexxt).PinFrame(emitterPose.Key).Position
                 tvMath.TVVec3Lerp(pp, pp1, pp2, 0.5)
-                pp2 = Frames(previous).PinFrame(mmm.Key).Position
+                pp2 = Frames(previous).PinFrame(emitterPose.Key).Position
                 tvMath.TVVec3Lerp(pp3, pp1, pp2, 0.5)
                 tvMath.TVVec3Lerp(p1, pp, pp3, 0.5)
-                tempframe.Position = p1
-                tempframe.Scale = Frames(twn).PinFrame(mmm.Key).Scale
-                xx.PinFrame.Add(mmm.Key, tempframe)
+                smoothedPose.Position = p1
+                smoothedPose.Scale = Frames(frameIndex).PinFrame(emitterPose.Key).Scale
+                smoothedFrame.PinFrame.Add(emitterPose.Key, smoothedPose)
             Next
 
 
-            xx.Index = Frames(twn).Index
-            xx.Speed = Frames(twn).Speed
-            xx.soundtomake = Frames(twn).soundtomake
-            NewFrames(twn) = xx
+            smoothedFrame.Index = Frames(frameIndex).Index
+            smoothedFrame.Speed = Frames(frameIndex).Speed
+            smoothedFrame.soundtomake = Frames(frameIndex).soundtomake
+            NewFrames(frameIndex) = smoothedFrame
         Next
         Frames = NewFrames
         getFrame(CurrentFrame)
@@ -992,77 +992,77 @@ skip:
     ''' as they were.
     ''' </summary>
     Sub smoothcurrentframe()
-        Dim wy, wy2, wy3, qw, qw2, qw3 As TV_3DQUATERNION
+        Dim thisQuat, wy2, wy3, qw, qw2, qw3 As TV_3DQUATERNION
         Dim pp, pp2, pp3, pp1 As TV_3DVECTOR
         Dim frr As Integer
-        Dim xx As New MonsterFrame
-        Dim twn As Integer = CurrentFrame
-        Dim ghf As TV_3DQUATERNION
-        Dim placeholder As TV_3DQUATERNION
+        Dim smoothedFrame As New MonsterFrame
+        Dim frameIndex As Integer = CurrentFrame
+        Dim neighbourQuat As TV_3DQUATERNION
+        Dim smoothedQuat As TV_3DQUATERNION
         Dim previous, nexxt As Integer
-        If twn = 0 Then
+        If frameIndex = 0 Then
             previous = 5
-            nexxt = twn + 1
-        ElseIf twn = 5 Then
-            previous = twn - 1
+            nexxt = frameIndex + 1
+        ElseIf frameIndex = 5 Then
+            previous = frameIndex - 1
             nexxt = 0
-        Else : previous = twn - 1
-            nexxt = twn + 1
+        Else : previous = frameIndex - 1
+            nexxt = frameIndex + 1
         End If
 
 
-        Dim baf As KeyValuePair(Of Integer, PnQ)
-        Dim tempframe As PnQ
+        Dim partPose As KeyValuePair(Of Integer, PnQ)
+        Dim smoothedPose As PnQ
         Dim q1, q2, q3, q4 As TV_3DQUATERNION
         Dim p1, p2, p3, p4 As TV_3DVECTOR
-        For Each baf In Frames(twn).OinFrame
-            tempframe = New PnQ
+        For Each partPose In Frames(frameIndex).OinFrame
+            smoothedPose = New PnQ
 
-            wy = Frames(twn).OinFrame(baf.Key).Quaternion
-            ghf = Frames(nexxt).OinFrame(baf.Key).Quaternion
-            tvMath.TVQuaternionLerp(qw, wy, ghf, 0.5)
-            ghf = Frames(previous).OinFrame(baf.Key).Quaternion
-            tvMath.TVQuaternionLerp(qw2, wy, ghf, 0.5)
-            tvMath.TVQuaternionLerp(placeholder, qw, qw2, 0.5)
-            tempframe.Quaternion = placeholder
-            pp1 = Frames(twn).OinFrame(baf.Key).Position
-            pp2 = Frames(nexxt).OinFrame(baf.Key).Position
+            thisQuat = Frames(frameIndex).OinFrame(partPose.Key).Quaternion
+            neighbourQuat = Frames(nexxt).OinFrame(partPose.Key).Quaternion
+            tvMath.TVQuaternionLerp(qw, thisQuat, neighbourQuat, 0.5)
+            neighbourQuat = Frames(previous).OinFrame(partPose.Key).Quaternion
+            tvMath.TVQuaternionLerp(qw2, thisQuat, neighbourQuat, 0.5)
+            tvMath.TVQuaternionLerp(smoothedQuat, qw, qw2, 0.5)
+            smoothedPose.Quaternion = smoothedQuat
+            pp1 = Frames(frameIndex).OinFrame(partPose.Key).Position
+            pp2 = Frames(nexxt).OinFrame(partPose.Key).Position
             tvMath.TVVec3Lerp(pp, pp1, pp2, 0.5)
-            pp2 = Frames(previous).OinFrame(baf.Key).Position
+            pp2 = Frames(previous).OinFrame(partPose.Key).Position
             tvMath.TVVec3Lerp(pp3, pp1, pp2, 0.5)
             tvMath.TVVec3Lerp(p1, pp, pp3, 0.5)
-            tempframe.Position = p1
-            tempframe.Scale = Frames(twn).OinFrame(baf.Key).Scale
-            xx.OinFrame.Add(baf.Key, tempframe)
+            smoothedPose.Position = p1
+            smoothedPose.Scale = Frames(frameIndex).OinFrame(partPose.Key).Scale
+            smoothedFrame.OinFrame.Add(partPose.Key, smoothedPose)
         Next
-        Dim mmm As KeyValuePair(Of Integer, PnQ)
+        Dim emitterPose As KeyValuePair(Of Integer, PnQ)
 
-        For Each mmm In Frames(twn).PinFrame
-            tempframe = New PnQ
+        For Each emitterPose In Frames(frameIndex).PinFrame
+            smoothedPose = New PnQ
 
-            wy = Frames(twn).PinFrame(mmm.Key).Quaternion
-            ghf = Frames(nexxt).PinFrame(mmm.Key).Quaternion
-            tvMath.TVQuaternionLerp(qw, wy, ghf, 0.5)
-            ghf = Frames(previous).PinFrame(mmm.Key).Quaternion
-            tvMath.TVQuaternionLerp(qw2, wy, ghf, 0.5)
-            tvMath.TVQuaternionLerp(placeholder, qw, qw2, 0.5)
-            tempframe.Quaternion = placeholder
-            pp1 = Frames(twn).PinFrame(mmm.Key).Position
-            pp2 = Frames(nexxt).PinFrame(mmm.Key).Position
+            thisQuat = Frames(frameIndex).PinFrame(emitterPose.Key).Quaternion
+            neighbourQuat = Frames(nexxt).PinFrame(emitterPose.Key).Quaternion
+            tvMath.TVQuaternionLerp(qw, thisQuat, neighbourQuat, 0.5)
+            neighbourQuat = Frames(previous).PinFrame(emitterPose.Key).Quaternion
+            tvMath.TVQuaternionLerp(qw2, thisQuat, neighbourQuat, 0.5)
+            tvMath.TVQuaternionLerp(smoothedQuat, qw, qw2, 0.5)
+            smoothedPose.Quaternion = smoothedQuat
+            pp1 = Frames(frameIndex).PinFrame(emitterPose.Key).Position
+            pp2 = Frames(nexxt).PinFrame(emitterPose.Key).Position
             tvMath.TVVec3Lerp(pp, pp1, pp2, 0.5)
-            pp2 = Frames(previous).PinFrame(mmm.Key).Position
+            pp2 = Frames(previous).PinFrame(emitterPose.Key).Position
             tvMath.TVVec3Lerp(pp3, pp1, pp2, 0.5)
             tvMath.TVVec3Lerp(p1, pp, pp3, 0.5)
-            tempframe.Position = p1
-            tempframe.Scale = Frames(twn).PinFrame(mmm.Key).Scale
-            xx.PinFrame.Add(mmm.Key, tempframe)
+            smoothedPose.Position = p1
+            smoothedPose.Scale = Frames(frameIndex).PinFrame(emitterPose.Key).Scale
+            smoothedFrame.PinFrame.Add(emitterPose.Key, smoothedPose)
         Next
 
-        xx.Index = Frames(twn).Index
-        xx.Speed = Frames(twn).Speed
-        xx.soundtomake = Frames(twn).soundtomake
-        Frames(twn) = xx
-        getFrame(twn)
+        smoothedFrame.Index = Frames(frameIndex).Index
+        smoothedFrame.Speed = Frames(frameIndex).Speed
+        smoothedFrame.soundtomake = Frames(frameIndex).soundtomake
+        Frames(frameIndex) = smoothedFrame
+        getFrame(frameIndex)
     End Sub
     ''' <summary>
     ''' Restores only rotation and position, not scale, then stores the result in the current frame.
