@@ -811,32 +811,32 @@ skip:
     ''' editing, and this method never unlocks.
     ''' </summary>
     Sub checkanimationdata()
-        If Loader.Anis(0).Contains("none") Or Loader.Anis(0) = "" Then
+        If Loader.Anis(WorkingAni.idle).Contains("none") Or Loader.Anis(WorkingAni.idle) = "" Then
             MakerDisplay.PictureBox1.BackColor = Color.DarkRed
         Else : MakerDisplay.PictureBox1.BackColor = Color.DarkGreen
             setlock(True)
         End If
-        If Loader.Anis(1).Contains("none") Or Loader.Anis(1) = "" Then
+        If Loader.Anis(WorkingAni.walk).Contains("none") Or Loader.Anis(WorkingAni.walk) = "" Then
             MakerDisplay.PictureBox6.BackColor = Color.DarkRed
         Else : MakerDisplay.PictureBox6.BackColor = Color.DarkGreen
             setlock(True)
         End If
-        If Loader.Anis(2).Contains("none") Or Loader.Anis(2) = "" Then
+        If Loader.Anis(WorkingAni.b).Contains("none") Or Loader.Anis(WorkingAni.b) = "" Then
             MakerDisplay.PictureBox11.BackColor = Color.DarkRed
         Else : MakerDisplay.PictureBox11.BackColor = Color.DarkGreen
             setlock(True)
         End If
-        If Loader.Anis(3).Contains("none") Or Loader.Anis(3) = "" Then
+        If Loader.Anis(WorkingAni.a).Contains("none") Or Loader.Anis(WorkingAni.a) = "" Then
             MakerDisplay.PictureBox12.BackColor = Color.DarkRed
         Else : MakerDisplay.PictureBox12.BackColor = Color.DarkGreen
             setlock(True)
         End If
-        If Loader.Anis(4).Contains("none") Or Loader.Anis(4) = "" Then
+        If Loader.Anis(WorkingAni.trick).Contains("none") Or Loader.Anis(WorkingAni.trick) = "" Then
             MakerDisplay.PictureBox13.BackColor = Color.DarkRed
         Else : MakerDisplay.PictureBox13.BackColor = Color.DarkGreen
             setlock(True)
         End If
-        If Loader.Anis(5).Contains("none") Or Loader.Anis(5) = "" Then
+        If Loader.Anis(WorkingAni.die).Contains("none") Or Loader.Anis(WorkingAni.die) = "" Then
             MakerDisplay.PictureBox14.BackColor = Color.DarkRed
         Else : MakerDisplay.PictureBox14.BackColor = Color.DarkGreen
             setlock(True)
