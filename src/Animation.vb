@@ -448,9 +448,9 @@ afterDragMove:
         Dim nexttext As String             ' Used to iterate through file one line at a time.
         Dim linestring() As String           ' Holds each line.
         If filestring <> "none" Then
-            Dim txt As New StringReader(filestring)
-            While txt.Peek() >= 0 ' Begin file read loop.
-                nexttext = txt.ReadLine()
+            Dim reader As New StringReader(filestring)
+            While reader.Peek() >= 0 ' Begin file read loop.
+                nexttext = reader.ReadLine()
                 If nexttext = "" Then GoTo skip
                 If nexttext = "none" Then GoTo skip
                 linestring = nexttext.Split(":"c)
@@ -503,7 +503,7 @@ afterDragMove:
                 End If
 skip:
             End While
-            txt.Close()
+            reader.Close()
         End If
         ' Pushes the loaded data into the scene and the UI.
         getFrame(CurrentFrame)
