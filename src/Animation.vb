@@ -155,9 +155,9 @@ Module Animation
     End Sub
     Sub AnimationInput()
 
-        Dim difx, dify, difz As Single
-        Dim tmd, skx, sky, skz As TV_3DVECTOR
-        Dim sssk, ssssk As TV_3DQUATERNION
+        Dim difx, dify, moveDistance As Single
+        Dim tmd, moveX, moveY, moveZ As TV_3DVECTOR
+        Dim yRotation, rotation As TV_3DQUATERNION
         If anidowned = True Then
 
             If msphere.connectid <> 0 Or msphere.connectedparticle <> 0 Then
@@ -165,7 +165,7 @@ Module Animation
                     ' Move distance grows with camera distance. For example, 100 pixels of drag at
                     ' zzoom 200 gives 100 * (200 / 100) / 50 = 4 units. Rotation uses the raw
                     ' pixel offset in difx instead.
-                    difz = (tmpMouseX - stuff.stx) * (zzoom / 100) / 50
+                    moveDistance = (tmpMouseX - stuff.stx) * (zzoom / 100) / 50
                     dify = (tmpMouseY - stuff.sty) * (zzoom / 100) / 50
                     difx = tmpMouseX - stuff.stx
                     ' The drag offset is always measured from the drag start point (stx, sty), so
@@ -180,60 +180,60 @@ Module Animation
 
                     ' Holding left shift skips the move but not the reset above, so the part stays
                     ' at its drag-start pose for this update.
-                    If InputEngine.IsKeyPressed(CONST_TV_KEY.TV_KEY_LEFTSHIFT) Then GoTo blah
+                    If InputEngine.IsKeyPressed(CONST_TV_KEY.TV_KEY_LEFTSHIFT) Then GoTo afterDragMove
                     Select Case action
 
                         Case "x"
-                            skx = globals.Vector3(difz, 0, 0)
+                            moveX = globals.Vector3(moveDistance, 0, 0)
 
                             If msphere.connectedparticle = 0 Then
-                                stuff.PositionSelected(skx)
-                            Else : Effectparticles.PositionSelectedParticle(skx)
+                                stuff.PositionSelected(moveX)
+                            Else : Effectparticles.PositionSelectedParticle(moveX)
                             End If
 
                         Case "y"
 
-                            sky = globals.Vector3(0, difz, 0)
+                            moveY = globals.Vector3(0, moveDistance, 0)
 
                             If msphere.connectedparticle = 0 Then
-                                stuff.PositionSelected(sky)
-                            Else : Effectparticles.PositionSelectedParticle(sky)
+                                stuff.PositionSelected(moveY)
+                            Else : Effectparticles.PositionSelectedParticle(moveY)
                             End If
 
                         Case "z"
 
-                            skz = globals.Vector3(0, 0, difz)
+                            moveZ = globals.Vector3(0, 0, moveDistance)
                             If msphere.connectedparticle = 0 Then
-                                stuff.PositionSelected(skz)
-                            Else : Effectparticles.PositionSelectedParticle(skz)
+                                stuff.PositionSelected(moveZ)
+                            Else : Effectparticles.PositionSelectedParticle(moveZ)
                             End If
 
                         Case "csx"
 
-                            ssssk = stuff.Rotateify(globals.Vector3(difx, 0, 0))
+                            rotation = stuff.Rotateify(globals.Vector3(difx, 0, 0))
                             If msphere.connectedparticle = 0 Then
-                                stuff.RotateSelected(ssssk)
-                            Else : Effectparticles.RotateSelectedParticle(ssssk)
+                                stuff.RotateSelected(rotation)
+                            Else : Effectparticles.RotateSelectedParticle(rotation)
                             End If
 
                         Case "csy"
-                            sssk = stuff.Rotateify(globals.Vector3(0, difx, 0))
+                            yRotation = stuff.Rotateify(globals.Vector3(0, difx, 0))
                             If msphere.connectedparticle = 0 Then
-                                stuff.RotateSelected(sssk)
-                            Else : Effectparticles.RotateSelectedParticle(sssk)
+                                stuff.RotateSelected(yRotation)
+                            Else : Effectparticles.RotateSelectedParticle(yRotation)
                             End If
                         Case "csz"
-                            ssssk = stuff.Rotateify(globals.Vector3(0, 0, difx))
+                            rotation = stuff.Rotateify(globals.Vector3(0, 0, difx))
                             If msphere.connectedparticle = 0 Then
-                                stuff.RotateSelected(ssssk)
-                            Else : Effectparticles.RotateSelectedParticle(ssssk)
+                                stuff.RotateSelected(rotation)
+                            Else : Effectparticles.RotateSelectedParticle(rotation)
                             End If
                     End Select
                 End If
 
             End If
         End If
-blah:
+afterDragMove:
 
         If button1 And onscreen = True And anidowned = False Then
 
@@ -252,13 +252,13 @@ blah:
                 If CollisionResult.GetCollisionObjectType = CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH Then
                     stuff.stx = tmpMouseX
                     stuff.sty = tmpMouseY
-                    Dim lk As String
-                    lk = CollisionResult.GetCollisionMesh.GetMeshName
+                    Dim hitName As String
+                    hitName = CollisionResult.GetCollisionMesh.GetMeshName
                     ' Only a hit mesh whose name is not a particle key starts a drag. Its name
                     ' becomes the action matched by the Select Case above.
-                    If Effectparticles.Particles.ContainsKey(Val(lk)) = False Then
+                    If Effectparticles.Particles.ContainsKey(Val(hitName)) = False Then
                         anidowned = True
-                        stuff.action = lk
+                        stuff.action = hitName
                         ' setbase records the drag-start pose that restoreBase returns to on every
                         ' update.
                         If monsterstuff.Objects.ContainsKey(stuff.msphere.connectid) Then
@@ -276,24 +276,24 @@ blah:
             SetFrame(CurrentFrame)
             If Not anidowned Then
 
-                Dim wss As Boolean = stuff.msphere.Visable
+                Dim wasVisible As Boolean = stuff.msphere.Visable
                 ' The gizmo sphere is hidden only for this pick so the click reaches the actor or
                 ' emitter behind it. Its earlier visibility is restored afterwards.
                 stuff.msphere.Visable = False
                 CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, 9, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
-                stuff.msphere.Visable = wss
+                stuff.msphere.Visable = wasVisible
                 If CollisionResult.IsCollision Then
                     If CollisionResult.GetCollisionObjectType = CONST_TV_OBJECT_TYPE.TV_OBJECT_ACTOR Then
-                        Dim sl As Integer
-                        sl = Val(CollisionResult.GetCollisionActor.GetName)
+                        Dim actorId As Integer
+                        actorId = Val(CollisionResult.GetCollisionActor.GetName)
 
-                        If monsterstuff.Objects.ContainsKey(sl) Then
+                        If monsterstuff.Objects.ContainsKey(actorId) Then
 
-                            selectobject(sl)
+                            selectobject(actorId)
                         End If
-                    Else : Dim ok As Integer = Val(CollisionResult.GetCollisionMesh.GetMeshName)
-                        If Effectparticles.Particles.ContainsKey(ok) Then
-                            selectparticle(ok)
+                    Else : Dim particleId As Integer = Val(CollisionResult.GetCollisionMesh.GetMeshName)
+                        If Effectparticles.Particles.ContainsKey(particleId) Then
+                            selectparticle(particleId)
                         End If
                     End If
                 End If
@@ -317,32 +317,32 @@ blah:
     ''' BaseFrame, not a copy.
     ''' </summary>
     Sub IntFrames()
-        Dim piw As Integer
-        For piw = 0 To 5
-            Frames(piw) = New MonsterFrame
-            Frames(piw).Index = piw
-            SetFrame(piw)
+        Dim frameIndex As Integer
+        For frameIndex = 0 To 5
+            Frames(frameIndex) = New MonsterFrame
+            Frames(frameIndex).Index = frameIndex
+            SetFrame(frameIndex)
         Next
         BaseFrame = New MonsterFrame
         BaseFrame.OinFrame.Clear()
         BaseFrame.PinFrame.Clear()
-        Dim wuha As KeyValuePair(Of Integer, things)
-        Dim tmpwa As PnQ
-        For Each wuha In monsterstuff.Objects
-            tmpwa = New PnQ
-            tmpwa.Quaternion = wuha.Value.Quaternion
-            tmpwa.Position = wuha.Value.Position
-            tmpwa.Scale = wuha.Value.A.GetScale
-            BaseFrame.OinFrame.Add(wuha.Key, tmpwa)
+        Dim part As KeyValuePair(Of Integer, things)
+        Dim partPose As PnQ
+        For Each part In monsterstuff.Objects
+            partPose = New PnQ
+            partPose.Quaternion = part.Value.Quaternion
+            partPose.Position = part.Value.Position
+            partPose.Scale = part.Value.A.GetScale
+            BaseFrame.OinFrame.Add(part.Key, partPose)
         Next
-        Dim deahe As KeyValuePair(Of Integer, Emit)
-        Dim i As PnQ
-        For Each deahe In Effectparticles.Particles
-            i = New PnQ
-            i.Quaternion = deahe.Value.Quaternion
-            i.Position = deahe.Value.Position
-            i.Scale = deahe.Value.emesh.GetScale
-            BaseFrame.PinFrame.Add(deahe.Key, i)
+        Dim emitter As KeyValuePair(Of Integer, Emit)
+        Dim emitterPose As PnQ
+        For Each emitter In Effectparticles.Particles
+            emitterPose = New PnQ
+            emitterPose.Quaternion = emitter.Value.Quaternion
+            emitterPose.Position = emitter.Value.Position
+            emitterPose.Scale = emitter.Value.emesh.GetScale
+            BaseFrame.PinFrame.Add(emitter.Key, emitterPose)
         Next
         Copyframe = BaseFrame
     End Sub
@@ -353,23 +353,23 @@ blah:
     Sub SetFrame(ByVal Num)
         Frames(Num).OinFrame.Clear()
         Frames(Num).PinFrame.Clear()
-        Dim wuha As KeyValuePair(Of Integer, things)
-        Dim tmpwa As PnQ
-        For Each wuha In monsterstuff.Objects
-            tmpwa = New PnQ
-            tmpwa.Quaternion = wuha.Value.Quaternion
-            tmpwa.Position = wuha.Value.Position
-            tmpwa.Scale = wuha.Value.A.GetScale
-            Frames(Num).OinFrame.Add(wuha.Key, tmpwa)
+        Dim part As KeyValuePair(Of Integer, things)
+        Dim partPose As PnQ
+        For Each part In monsterstuff.Objects
+            partPose = New PnQ
+            partPose.Quaternion = part.Value.Quaternion
+            partPose.Position = part.Value.Position
+            partPose.Scale = part.Value.A.GetScale
+            Frames(Num).OinFrame.Add(part.Key, partPose)
         Next
-        Dim deahe As KeyValuePair(Of Integer, Emit)
-        Dim i As PnQ
-        For Each deahe In Effectparticles.Particles
-            i = New PnQ
-            i.Quaternion = deahe.Value.Quaternion
-            i.Position = deahe.Value.Position
-            i.Scale = deahe.Value.emesh.GetScale
-            Frames(Num).PinFrame.Add(deahe.Key, i)
+        Dim emitter As KeyValuePair(Of Integer, Emit)
+        Dim emitterPose As PnQ
+        For Each emitter In Effectparticles.Particles
+            emitterPose = New PnQ
+            emitterPose.Quaternion = emitter.Value.Quaternion
+            emitterPose.Position = emitter.Value.Position
+            emitterPose.Scale = emitter.Value.emesh.GetScale
+            Frames(Num).PinFrame.Add(emitter.Key, emitterPose)
         Next
         Frames(Num).Speed = MakerDisplay.TrackBar4.Value
         Frames(Num).soundtomake = MakerDisplay.ComboBox3.SelectedItem
@@ -379,22 +379,22 @@ blah:
     ''' the frame must exist in Particles.
     ''' </summary>
     Sub getFrame(ByVal num)
-        Dim wuha As KeyValuePair(Of Integer, PnQ)
-        For Each wuha In Frames(num).OinFrame
-            If monsterstuff.Objects.ContainsKey(wuha.Key) Then
-                monsterstuff.Objects(wuha.Key).Quaternion = wuha.Value.Quaternion
-                monsterstuff.Objects(wuha.Key).Position = wuha.Value.Position
-                monsterstuff.Objects(wuha.Key).A.SetScale(wuha.Value.Scale.x, wuha.Value.Scale.y, wuha.Value.Scale.z)
+        Dim partPose As KeyValuePair(Of Integer, PnQ)
+        For Each partPose In Frames(num).OinFrame
+            If monsterstuff.Objects.ContainsKey(partPose.Key) Then
+                monsterstuff.Objects(partPose.Key).Quaternion = partPose.Value.Quaternion
+                monsterstuff.Objects(partPose.Key).Position = partPose.Value.Position
+                monsterstuff.Objects(partPose.Key).A.SetScale(partPose.Value.Scale.x, partPose.Value.Scale.y, partPose.Value.Scale.z)
                 ' Re-basing each part makes the next drag start from the loaded pose.
-                monsterstuff.Objects(wuha.Key).setbase()
+                monsterstuff.Objects(partPose.Key).setbase()
             End If
         Next
-        Dim deahe As KeyValuePair(Of Integer, PnQ)
-        For Each deahe In Frames(num).PinFrame
-            Effectparticles.Particles(deahe.Key).Quaternion = deahe.Value.Quaternion
-            Effectparticles.Particles(deahe.Key).Position = deahe.Value.Position
-            Effectparticles.Particles(deahe.Key).emesh.SetScale(deahe.Value.Scale.x, deahe.Value.Scale.y, deahe.Value.Scale.z)
-            Effectparticles.Particles(deahe.Key).SetBase()
+        Dim emitterPose As KeyValuePair(Of Integer, PnQ)
+        For Each emitterPose In Frames(num).PinFrame
+            Effectparticles.Particles(emitterPose.Key).Quaternion = emitterPose.Value.Quaternion
+            Effectparticles.Particles(emitterPose.Key).Position = emitterPose.Value.Position
+            Effectparticles.Particles(emitterPose.Key).emesh.SetScale(emitterPose.Value.Scale.x, emitterPose.Value.Scale.y, emitterPose.Value.Scale.z)
+            Effectparticles.Particles(emitterPose.Key).SetBase()
         Next
 
         ' TrackBar throws if Speed is outside its Minimum to Maximum range.
@@ -448,9 +448,9 @@ blah:
         Dim nexttext As String             ' Used to iterate through file one line at a time.
         Dim linestring() As String           ' Holds each line.
         If filestring <> "none" Then
-            Dim txt As New StringReader(filestring)
-            While txt.Peek() >= 0 ' Begin file read loop.
-                nexttext = txt.ReadLine()
+            Dim reader As New StringReader(filestring)
+            While reader.Peek() >= 0 ' Begin file read loop.
+                nexttext = reader.ReadLine()
                 If nexttext = "" Then GoTo skip
                 If nexttext = "none" Then GoTo skip
                 linestring = nexttext.Split(":"c)
@@ -503,7 +503,7 @@ blah:
                 End If
 skip:
             End While
-            txt.Close()
+            reader.Close()
         End If
         ' Pushes the loaded data into the scene and the UI.
         getFrame(CurrentFrame)
@@ -563,25 +563,25 @@ skip:
     ''' in Frames(f2).OinFrame, because the SortedList indexer throws on a missing key.
     ''' </summary>
     Sub GetFrameLerp(ByVal f1 As Integer, ByVal f2 As Integer, ByVal l As Single)
-        Dim wuha As KeyValuePair(Of Integer, PnQ)
-        Dim ttc As Single
+        Dim partPose As KeyValuePair(Of Integer, PnQ)
+        Dim dotProduct As Single
         Dim qMatrix As TV_3DMATRIX
         Dim tp, resultpos As TV_3DVECTOR
         Dim q1, q2 As TV_3DQUATERNION
         Dim ts As TV_3DVECTOR
         Dim tiquat As TV_3DQUATERNION
-        Dim tinpos As TV_3DVECTOR
+        Dim resultscale As TV_3DVECTOR
         If l >= 1 Then
             Exit Sub
         End If
-        For Each wuha In Frames(f1).OinFrame
-            If monsterstuff.Objects.ContainsKey(wuha.Key) Then
-                tvMath.TVVec3Lerp(resultpos, wuha.Value.Position, Frames(f2).OinFrame(wuha.Key).Position, l)
-                monsterstuff.Objects(wuha.Key).mesh.SetPosition(resultpos.x, resultpos.y, resultpos.z)
-                tvMath.TVVec3Lerp(tinpos, wuha.Value.Scale, Frames(f2).OinFrame(wuha.Key).Scale, l)
-                q1 = wuha.Value.Quaternion
-                q2 = Frames(f2).OinFrame(wuha.Key).Quaternion
-                ttc = tvMath.TVQuaternionDot(q1, q2)
+        For Each partPose In Frames(f1).OinFrame
+            If monsterstuff.Objects.ContainsKey(partPose.Key) Then
+                tvMath.TVVec3Lerp(resultpos, partPose.Value.Position, Frames(f2).OinFrame(partPose.Key).Position, l)
+                monsterstuff.Objects(partPose.Key).mesh.SetPosition(resultpos.x, resultpos.y, resultpos.z)
+                tvMath.TVVec3Lerp(resultscale, partPose.Value.Scale, Frames(f2).OinFrame(partPose.Key).Scale, l)
+                q1 = partPose.Value.Quaternion
+                q2 = Frames(f2).OinFrame(partPose.Key).Quaternion
+                dotProduct = tvMath.TVQuaternionDot(q1, q2)
                 ' q and -q are the same rotation. Flipping q1 when the dot product is negative
                 ' makes the interpolation take the shorter way round.
                 If tvMath.TVQuaternionDot(q1, q2) < 0.0 Then
@@ -596,7 +596,7 @@ skip:
                 ' Halfway between (0,0,0,1) and (0,0,1,0) gives (0,0,0.5,0.5), which has length
                 ' about 0.707.
                 tvMath.TVQuaternionNormalize(q1, q1)
-                monsterstuff.Objects(wuha.Key).mesh.SetQuaternion(q1)
+                monsterstuff.Objects(partPose.Key).mesh.SetQuaternion(q1)
             End If
         Next
     End Sub
@@ -605,26 +605,26 @@ skip:
     ''' scale.
     ''' </summary>
     Sub GlobalGetFrameLerp(ByVal f1 As Integer, ByVal f2 As Integer, ByVal l As Single)
-        Dim wuha As KeyValuePair(Of Integer, PnQ)
-        Dim ttc As Single
+        Dim partPose As KeyValuePair(Of Integer, PnQ)
+        Dim dotProduct As Single
         Dim qMatrix As TV_3DMATRIX
         Dim tp, resultpos As TV_3DVECTOR
         Dim q1, q2 As TV_3DQUATERNION
         Dim ts As TV_3DVECTOR
         Dim tiquat As TV_3DQUATERNION
-        Dim tinpos As TV_3DVECTOR
+        Dim resultscale As TV_3DVECTOR
         If l >= 1 Then
             Exit Sub
         End If
-        For Each wuha In GlobalFrames(f1).OinFrame
-            If monsterstuff.Objects.ContainsKey(wuha.Key) Then
-                tvMath.TVVec3Lerp(resultpos, wuha.Value.Position, GlobalFrames(f2).OinFrame(wuha.Key).Position, l)
-                monsterstuff.Objects(wuha.Key).A.SetPosition(resultpos.x, resultpos.y, resultpos.z)
-                tvMath.TVVec3Lerp(tinpos, wuha.Value.Scale, GlobalFrames(f2).OinFrame(wuha.Key).Scale, l)
-                monsterstuff.Objects(wuha.Key).A.SetScale(tinpos.x, tinpos.y, tinpos.z)
-                q1 = wuha.Value.Quaternion
-                q2 = GlobalFrames(f2).OinFrame(wuha.Key).Quaternion
-                ttc = tvMath.TVQuaternionDot(q1, q2)
+        For Each partPose In GlobalFrames(f1).OinFrame
+            If monsterstuff.Objects.ContainsKey(partPose.Key) Then
+                tvMath.TVVec3Lerp(resultpos, partPose.Value.Position, GlobalFrames(f2).OinFrame(partPose.Key).Position, l)
+                monsterstuff.Objects(partPose.Key).A.SetPosition(resultpos.x, resultpos.y, resultpos.z)
+                tvMath.TVVec3Lerp(resultscale, partPose.Value.Scale, GlobalFrames(f2).OinFrame(partPose.Key).Scale, l)
+                monsterstuff.Objects(partPose.Key).A.SetScale(resultscale.x, resultscale.y, resultscale.z)
+                q1 = partPose.Value.Quaternion
+                q2 = GlobalFrames(f2).OinFrame(partPose.Key).Quaternion
+                dotProduct = tvMath.TVQuaternionDot(q1, q2)
                 If tvMath.TVQuaternionDot(q1, q2) < 0.0 Then
                     q1.x = -q1.x
                     q1.y = -q1.y
@@ -634,22 +634,22 @@ skip:
                 tvMath.TVQuaternionLerp(q1, q1, q2, l)
                 tvMath.TVMatrixRotationQuaternion(qMatrix, q1)
                 tvMath.TVQuaternionNormalize(q1, q1)
-                monsterstuff.Objects(wuha.Key).A.SetQuaternion(q1)
+                monsterstuff.Objects(partPose.Key).A.SetQuaternion(q1)
             End If
         Next
-        Dim deahe As KeyValuePair(Of Integer, PnQ)
-        For Each deahe In GlobalFrames(f1).PinFrame
+        Dim emitterPose As KeyValuePair(Of Integer, PnQ)
+        For Each emitterPose In GlobalFrames(f1).PinFrame
 
-            tiquat = deahe.Value.Quaternion
-            If tvMath.TVQuaternionDot(tiquat, GlobalFrames(f2).PinFrame(deahe.Key).Quaternion) < 0.0 Then
+            tiquat = emitterPose.Value.Quaternion
+            If tvMath.TVQuaternionDot(tiquat, GlobalFrames(f2).PinFrame(emitterPose.Key).Quaternion) < 0.0 Then
                 tvMath.TVQuaternionInverse(tiquat, tiquat)
             End If
-            tvMath.TVQuaternionLerp(tiquat, tiquat, GlobalFrames(f2).PinFrame(deahe.Key).Quaternion, l)
+            tvMath.TVQuaternionLerp(tiquat, tiquat, GlobalFrames(f2).PinFrame(emitterPose.Key).Quaternion, l)
 
-            Effectparticles.Particles(deahe.Key).Quaternion = tiquat
+            Effectparticles.Particles(emitterPose.Key).Quaternion = tiquat
 
-            tvMath.TVVec3Lerp(tp, deahe.Value.Position, GlobalFrames(f2).PinFrame(deahe.Key).Position, l)
-            Effectparticles.Particles(deahe.Key).Position = tp
+            tvMath.TVVec3Lerp(tp, emitterPose.Value.Position, GlobalFrames(f2).PinFrame(emitterPose.Key).Position, l)
+            Effectparticles.Particles(emitterPose.Key).Position = tp
 
         Next
     End Sub
@@ -678,12 +678,12 @@ skip:
             Next
             ' Parents are attached in a second loop so that every parent's mesh already exists
             ' before any child attaches to it.
-            Dim blaba As KeyValuePair(Of Integer, things)
+            Dim part As KeyValuePair(Of Integer, things)
             Dim whatsmyparent As Integer
-            For Each blaba In monsterstuff.Objects
-                whatsmyparent = blaba.Value.Parent
+            For Each part In monsterstuff.Objects
+                whatsmyparent = part.Value.Parent
                 If monsterstuff.Objects.ContainsKey(whatsmyparent) Then
-                    blaba.Value.mesh.AttachTo(CONST_TV_NODETYPE.TV_NODETYPE_MESH, monsterstuff.Objects(whatsmyparent).mesh.GetIndex, 1, True, True)
+                    part.Value.mesh.AttachTo(CONST_TV_NODETYPE.TV_NODETYPE_MESH, monsterstuff.Objects(whatsmyparent).mesh.GetIndex, 1, True, True)
 
                 End If
 
@@ -772,23 +772,23 @@ skip:
     ''' the scene matches.
     ''' </summary>
     Sub QuaternionTrim()
-        Dim fd As KeyValuePair(Of Integer, things)
+        Dim part As KeyValuePair(Of Integer, things)
         Dim d As MonsterFrame
         Dim k As TV_3DQUATERNION
         Dim f As TV_3DVECTOR
         For Each d In Animation.Frames
-            For Each fd In monsterstuff.Objects
-                k = d.OinFrame(fd.Key).Quaternion
+            For Each part In monsterstuff.Objects
+                k = d.OinFrame(part.Key).Quaternion
                 k.x = Math.Round(k.x, 3)
                 k.y = Math.Round(k.y, 3)
                 k.z = Math.Round(k.z, 3)
                 k.w = Math.Round(k.w, 3)
-                d.OinFrame(fd.Key).Quaternion = k
-                f = d.OinFrame(fd.Key).Position
+                d.OinFrame(part.Key).Quaternion = k
+                f = d.OinFrame(part.Key).Position
                 f.x = Math.Round(f.x, 3)
                 f.y = Math.Round(f.y, 3)
                 f.z = Math.Round(f.z, 3)
-                d.OinFrame(fd.Key).Position = f
+                d.OinFrame(part.Key).Position = f
             Next
         Next
         getFrame(Animation.CurrentFrame)
@@ -811,32 +811,32 @@ skip:
     ''' editing, and this method never unlocks.
     ''' </summary>
     Sub checkanimationdata()
-        If Loader.Anis(0).Contains("none") Or Loader.Anis(0) = "" Then
+        If Loader.Anis(WorkingAni.idle).Contains("none") Or Loader.Anis(WorkingAni.idle) = "" Then
             MakerDisplay.PictureBox1.BackColor = Color.DarkRed
         Else : MakerDisplay.PictureBox1.BackColor = Color.DarkGreen
             setlock(True)
         End If
-        If Loader.Anis(1).Contains("none") Or Loader.Anis(1) = "" Then
+        If Loader.Anis(WorkingAni.walk).Contains("none") Or Loader.Anis(WorkingAni.walk) = "" Then
             MakerDisplay.PictureBox6.BackColor = Color.DarkRed
         Else : MakerDisplay.PictureBox6.BackColor = Color.DarkGreen
             setlock(True)
         End If
-        If Loader.Anis(2).Contains("none") Or Loader.Anis(2) = "" Then
+        If Loader.Anis(WorkingAni.b).Contains("none") Or Loader.Anis(WorkingAni.b) = "" Then
             MakerDisplay.PictureBox11.BackColor = Color.DarkRed
         Else : MakerDisplay.PictureBox11.BackColor = Color.DarkGreen
             setlock(True)
         End If
-        If Loader.Anis(3).Contains("none") Or Loader.Anis(3) = "" Then
+        If Loader.Anis(WorkingAni.a).Contains("none") Or Loader.Anis(WorkingAni.a) = "" Then
             MakerDisplay.PictureBox12.BackColor = Color.DarkRed
         Else : MakerDisplay.PictureBox12.BackColor = Color.DarkGreen
             setlock(True)
         End If
-        If Loader.Anis(4).Contains("none") Or Loader.Anis(4) = "" Then
+        If Loader.Anis(WorkingAni.trick).Contains("none") Or Loader.Anis(WorkingAni.trick) = "" Then
             MakerDisplay.PictureBox13.BackColor = Color.DarkRed
         Else : MakerDisplay.PictureBox13.BackColor = Color.DarkGreen
             setlock(True)
         End If
-        If Loader.Anis(5).Contains("none") Or Loader.Anis(5) = "" Then
+        If Loader.Anis(WorkingAni.die).Contains("none") Or Loader.Anis(WorkingAni.die) = "" Then
             MakerDisplay.PictureBox14.BackColor = Color.DarkRed
         Else : MakerDisplay.PictureBox14.BackColor = Color.DarkGreen
             setlock(True)
@@ -863,9 +863,9 @@ skip:
     ''' Does not unlock, because checkanimationdata only ever locks.
     ''' </summary>
     Sub ClearAnimationData()
-        Dim blackysack As Integer
-        For blackysack = 0 To Loader.Anis.Length - 1
-            Loader.Anis(blackysack) = "none"
+        Dim slot As Integer
+        For slot = 0 To Loader.Anis.Length - 1
+            Loader.Anis(slot) = "none"
         Next
         Animation.checkanimationdata()
     End Sub
@@ -899,80 +899,80 @@ skip:
     ''' </summary>
     Sub SmoothAni()
         Dim NewFrames(5) As MonsterFrame
-        Dim wy, wy2, wy3, qw, qw2, qw3 As TV_3DQUATERNION
+        Dim thisQuat, wy2, wy3, qw, qw2, qw3 As TV_3DQUATERNION
         Dim pp, pp2, pp3, pp1 As TV_3DVECTOR
         Dim frr As Integer
-        Dim xx As MonsterFrame
-        Dim ghf As TV_3DQUATERNION
-        Dim placeholder As TV_3DQUATERNION
-        Dim twn, previous, nexxt As Integer
-        For twn = 0 To 5
-            xx = New MonsterFrame
+        Dim smoothedFrame As MonsterFrame
+        Dim neighbourQuat As TV_3DQUATERNION
+        Dim smoothedQuat As TV_3DQUATERNION
+        Dim frameIndex, previous, nexxt As Integer
+        For frameIndex = 0 To 5
+            smoothedFrame = New MonsterFrame
 
-            If twn = 0 Then
+            If frameIndex = 0 Then
                 previous = 5
-                nexxt = twn + 1
-            ElseIf twn = 5 Then
-                previous = twn - 1
+                nexxt = frameIndex + 1
+            ElseIf frameIndex = 5 Then
+                previous = frameIndex - 1
 
                 nexxt = 0
-            Else : previous = twn - 1
-                nexxt = twn + 1
+            Else : previous = frameIndex - 1
+                nexxt = frameIndex + 1
             End If
 
 
-            Dim baf As KeyValuePair(Of Integer, PnQ)
-            Dim tempframe As PnQ
+            Dim partPose As KeyValuePair(Of Integer, PnQ)
+            Dim smoothedPose As PnQ
             Dim q1, q2, q3, q4 As TV_3DQUATERNION
             Dim p1, p2, p3, p4 As TV_3DVECTOR
-            For Each baf In Frames(twn).OinFrame
-                tempframe = New PnQ
+            For Each partPose In Frames(frameIndex).OinFrame
+                smoothedPose = New PnQ
 
-                wy = Frames(twn).OinFrame(baf.Key).Quaternion
-                ghf = Frames(nexxt).OinFrame(baf.Key).Quaternion
-                tvMath.TVQuaternionLerp(qw, wy, ghf, 0.5)
-                ghf = Frames(previous).OinFrame(baf.Key).Quaternion
-                tvMath.TVQuaternionLerp(qw2, wy, ghf, 0.5)
-                tvMath.TVQuaternionLerp(placeholder, qw, qw2, 0.5)
-                tempframe.Quaternion = placeholder
-                pp1 = Frames(twn).OinFrame(baf.Key).Position
-                pp2 = Frames(nexxt).OinFrame(baf.Key).Position
+                thisQuat = Frames(frameIndex).OinFrame(partPose.Key).Quaternion
+                neighbourQuat = Frames(nexxt).OinFrame(partPose.Key).Quaternion
+                tvMath.TVQuaternionLerp(qw, thisQuat, neighbourQuat, 0.5)
+                neighbourQuat = Frames(previous).OinFrame(partPose.Key).Quaternion
+                tvMath.TVQuaternionLerp(qw2, thisQuat, neighbourQuat, 0.5)
+                tvMath.TVQuaternionLerp(smoothedQuat, qw, qw2, 0.5)
+                smoothedPose.Quaternion = smoothedQuat
+                pp1 = Frames(frameIndex).OinFrame(partPose.Key).Position
+                pp2 = Frames(nexxt).OinFrame(partPose.Key).Position
                 tvMath.TVVec3Lerp(pp, pp1, pp2, 0.5)
-                pp2 = Frames(previous).OinFrame(baf.Key).Position
+                pp2 = Frames(previous).OinFrame(partPose.Key).Position
                 tvMath.TVVec3Lerp(pp3, pp1, pp2, 0.5)
                 tvMath.TVVec3Lerp(p1, pp, pp3, 0.5)
-                tempframe.Position = p1
-                tempframe.Scale = Frames(twn).OinFrame(baf.Key).Scale
-                xx.OinFrame.Add(baf.Key, tempframe)
+                smoothedPose.Position = p1
+                smoothedPose.Scale = Frames(frameIndex).OinFrame(partPose.Key).Scale
+                smoothedFrame.OinFrame.Add(partPose.Key, smoothedPose)
             Next
-            Dim mmm As KeyValuePair(Of Integer, PnQ)
+            Dim emitterPose As KeyValuePair(Of Integer, PnQ)
 
-            For Each mmm In Frames(twn).PinFrame
-                tempframe = New PnQ
+            For Each emitterPose In Frames(frameIndex).PinFrame
+                smoothedPose = New PnQ
 
-                wy = Frames(twn).PinFrame(mmm.Key).Quaternion
-                ghf = Frames(nexxt).PinFrame(mmm.Key).Quaternion
-                tvMath.TVQuaternionLerp(qw, wy, ghf, 0.5)
-                ghf = Frames(previous).PinFrame(mmm.Key).Quaternion
-                tvMath.TVQuaternionLerp(qw2, wy, ghf, 0.5)
-                tvMath.TVQuaternionLerp(placeholder, qw, qw2, 0.5)
-                tempframe.Quaternion = placeholder
-                pp1 = Frames(twn).PinFrame(mmm.Key).Position
-                pp2 = Frames(nexxt).PinFrame(mmm.Key).Position
+                thisQuat = Frames(frameIndex).PinFrame(emitterPose.Key).Quaternion
+                neighbourQuat = Frames(nexxt).PinFrame(emitterPose.Key).Quaternion
+                tvMath.TVQuaternionLerp(qw, thisQuat, neighbourQuat, 0.5)
+                neighbourQuat = Frames(previous).PinFrame(emitterPose.Key).Quaternion
+                tvMath.TVQuaternionLerp(qw2, thisQuat, neighbourQuat, 0.5)
+                tvMath.TVQuaternionLerp(smoothedQuat, qw, qw2, 0.5)
+                smoothedPose.Quaternion = smoothedQuat
+                pp1 = Frames(frameIndex).PinFrame(emitterPose.Key).Position
+                pp2 = Frames(nexxt).PinFrame(emitterPose.Key).Position
                 tvMath.TVVec3Lerp(pp, pp1, pp2, 0.5)
-                pp2 = Frames(previous).PinFrame(mmm.Key).Position
+                pp2 = Frames(previous).PinFrame(emitterPose.Key).Position
                 tvMath.TVVec3Lerp(pp3, pp1, pp2, 0.5)
                 tvMath.TVVec3Lerp(p1, pp, pp3, 0.5)
-                tempframe.Position = p1
-                tempframe.Scale = Frames(twn).PinFrame(mmm.Key).Scale
-                xx.PinFrame.Add(mmm.Key, tempframe)
+                smoothedPose.Position = p1
+                smoothedPose.Scale = Frames(frameIndex).PinFrame(emitterPose.Key).Scale
+                smoothedFrame.PinFrame.Add(emitterPose.Key, smoothedPose)
             Next
 
 
-            xx.Index = Frames(twn).Index
-            xx.Speed = Frames(twn).Speed
-            xx.soundtomake = Frames(twn).soundtomake
-            NewFrames(twn) = xx
+            smoothedFrame.Index = Frames(frameIndex).Index
+            smoothedFrame.Speed = Frames(frameIndex).Speed
+            smoothedFrame.soundtomake = Frames(frameIndex).soundtomake
+            NewFrames(frameIndex) = smoothedFrame
         Next
         Frames = NewFrames
         getFrame(CurrentFrame)
@@ -982,9 +982,9 @@ skip:
     ''' Each call adds another 30 to every frame's speed.
     ''' </summary>
     Sub repairspeed()
-        Dim ghj As Integer
-        For ghj = 0 To 5
-            Frames(ghj).Speed += 30
+        Dim frameIndex As Integer
+        For frameIndex = 0 To 5
+            Frames(frameIndex).Speed += 30
         Next
     End Sub
     ''' <summary>
@@ -992,77 +992,77 @@ skip:
     ''' as they were.
     ''' </summary>
     Sub smoothcurrentframe()
-        Dim wy, wy2, wy3, qw, qw2, qw3 As TV_3DQUATERNION
+        Dim thisQuat, wy2, wy3, qw, qw2, qw3 As TV_3DQUATERNION
         Dim pp, pp2, pp3, pp1 As TV_3DVECTOR
         Dim frr As Integer
-        Dim xx As New MonsterFrame
-        Dim twn As Integer = CurrentFrame
-        Dim ghf As TV_3DQUATERNION
-        Dim placeholder As TV_3DQUATERNION
+        Dim smoothedFrame As New MonsterFrame
+        Dim frameIndex As Integer = CurrentFrame
+        Dim neighbourQuat As TV_3DQUATERNION
+        Dim smoothedQuat As TV_3DQUATERNION
         Dim previous, nexxt As Integer
-        If twn = 0 Then
+        If frameIndex = 0 Then
             previous = 5
-            nexxt = twn + 1
-        ElseIf twn = 5 Then
-            previous = twn - 1
+            nexxt = frameIndex + 1
+        ElseIf frameIndex = 5 Then
+            previous = frameIndex - 1
             nexxt = 0
-        Else : previous = twn - 1
-            nexxt = twn + 1
+        Else : previous = frameIndex - 1
+            nexxt = frameIndex + 1
         End If
 
 
-        Dim baf As KeyValuePair(Of Integer, PnQ)
-        Dim tempframe As PnQ
+        Dim partPose As KeyValuePair(Of Integer, PnQ)
+        Dim smoothedPose As PnQ
         Dim q1, q2, q3, q4 As TV_3DQUATERNION
         Dim p1, p2, p3, p4 As TV_3DVECTOR
-        For Each baf In Frames(twn).OinFrame
-            tempframe = New PnQ
+        For Each partPose In Frames(frameIndex).OinFrame
+            smoothedPose = New PnQ
 
-            wy = Frames(twn).OinFrame(baf.Key).Quaternion
-            ghf = Frames(nexxt).OinFrame(baf.Key).Quaternion
-            tvMath.TVQuaternionLerp(qw, wy, ghf, 0.5)
-            ghf = Frames(previous).OinFrame(baf.Key).Quaternion
-            tvMath.TVQuaternionLerp(qw2, wy, ghf, 0.5)
-            tvMath.TVQuaternionLerp(placeholder, qw, qw2, 0.5)
-            tempframe.Quaternion = placeholder
-            pp1 = Frames(twn).OinFrame(baf.Key).Position
-            pp2 = Frames(nexxt).OinFrame(baf.Key).Position
+            thisQuat = Frames(frameIndex).OinFrame(partPose.Key).Quaternion
+            neighbourQuat = Frames(nexxt).OinFrame(partPose.Key).Quaternion
+            tvMath.TVQuaternionLerp(qw, thisQuat, neighbourQuat, 0.5)
+            neighbourQuat = Frames(previous).OinFrame(partPose.Key).Quaternion
+            tvMath.TVQuaternionLerp(qw2, thisQuat, neighbourQuat, 0.5)
+            tvMath.TVQuaternionLerp(smoothedQuat, qw, qw2, 0.5)
+            smoothedPose.Quaternion = smoothedQuat
+            pp1 = Frames(frameIndex).OinFrame(partPose.Key).Position
+            pp2 = Frames(nexxt).OinFrame(partPose.Key).Position
             tvMath.TVVec3Lerp(pp, pp1, pp2, 0.5)
-            pp2 = Frames(previous).OinFrame(baf.Key).Position
+            pp2 = Frames(previous).OinFrame(partPose.Key).Position
             tvMath.TVVec3Lerp(pp3, pp1, pp2, 0.5)
             tvMath.TVVec3Lerp(p1, pp, pp3, 0.5)
-            tempframe.Position = p1
-            tempframe.Scale = Frames(twn).OinFrame(baf.Key).Scale
-            xx.OinFrame.Add(baf.Key, tempframe)
+            smoothedPose.Position = p1
+            smoothedPose.Scale = Frames(frameIndex).OinFrame(partPose.Key).Scale
+            smoothedFrame.OinFrame.Add(partPose.Key, smoothedPose)
         Next
-        Dim mmm As KeyValuePair(Of Integer, PnQ)
+        Dim emitterPose As KeyValuePair(Of Integer, PnQ)
 
-        For Each mmm In Frames(twn).PinFrame
-            tempframe = New PnQ
+        For Each emitterPose In Frames(frameIndex).PinFrame
+            smoothedPose = New PnQ
 
-            wy = Frames(twn).PinFrame(mmm.Key).Quaternion
-            ghf = Frames(nexxt).PinFrame(mmm.Key).Quaternion
-            tvMath.TVQuaternionLerp(qw, wy, ghf, 0.5)
-            ghf = Frames(previous).PinFrame(mmm.Key).Quaternion
-            tvMath.TVQuaternionLerp(qw2, wy, ghf, 0.5)
-            tvMath.TVQuaternionLerp(placeholder, qw, qw2, 0.5)
-            tempframe.Quaternion = placeholder
-            pp1 = Frames(twn).PinFrame(mmm.Key).Position
-            pp2 = Frames(nexxt).PinFrame(mmm.Key).Position
+            thisQuat = Frames(frameIndex).PinFrame(emitterPose.Key).Quaternion
+            neighbourQuat = Frames(nexxt).PinFrame(emitterPose.Key).Quaternion
+            tvMath.TVQuaternionLerp(qw, thisQuat, neighbourQuat, 0.5)
+            neighbourQuat = Frames(previous).PinFrame(emitterPose.Key).Quaternion
+            tvMath.TVQuaternionLerp(qw2, thisQuat, neighbourQuat, 0.5)
+            tvMath.TVQuaternionLerp(smoothedQuat, qw, qw2, 0.5)
+            smoothedPose.Quaternion = smoothedQuat
+            pp1 = Frames(frameIndex).PinFrame(emitterPose.Key).Position
+            pp2 = Frames(nexxt).PinFrame(emitterPose.Key).Position
             tvMath.TVVec3Lerp(pp, pp1, pp2, 0.5)
-            pp2 = Frames(previous).PinFrame(mmm.Key).Position
+            pp2 = Frames(previous).PinFrame(emitterPose.Key).Position
             tvMath.TVVec3Lerp(pp3, pp1, pp2, 0.5)
             tvMath.TVVec3Lerp(p1, pp, pp3, 0.5)
-            tempframe.Position = p1
-            tempframe.Scale = Frames(twn).PinFrame(mmm.Key).Scale
-            xx.PinFrame.Add(mmm.Key, tempframe)
+            smoothedPose.Position = p1
+            smoothedPose.Scale = Frames(frameIndex).PinFrame(emitterPose.Key).Scale
+            smoothedFrame.PinFrame.Add(emitterPose.Key, smoothedPose)
         Next
 
-        xx.Index = Frames(twn).Index
-        xx.Speed = Frames(twn).Speed
-        xx.soundtomake = Frames(twn).soundtomake
-        Frames(twn) = xx
-        getFrame(twn)
+        smoothedFrame.Index = Frames(frameIndex).Index
+        smoothedFrame.Speed = Frames(frameIndex).Speed
+        smoothedFrame.soundtomake = Frames(frameIndex).soundtomake
+        Frames(frameIndex) = smoothedFrame
+        getFrame(frameIndex)
     End Sub
     ''' <summary>
     ''' Restores only rotation and position, not scale, then stores the result in the current frame.
