@@ -115,9 +115,8 @@ Module Animation
             If onscreen = True Then
                 Dim ot, np, a As TV_3DVECTOR
                 ot = globals.Vector3(0, FocusHeight, 0)
-                ' Orbits the point at FocusHeight on the y axis. zzoom is distance, rotate is yaw
-                ' and rotate2 is pitch.
-                np = tvMath.MoveAroundPoint(ot, zzoom, rotate, -rotate2)
+                ' Orbits the point at FocusHeight on the y axis, zzoom away.
+                np = tvMath.MoveAroundPoint(ot, zzoom, camerayaw, -camerapitch)
                 a = AniCam.GetPosition
                 If zzoom > zzoommax Then
                     zzoom = zzoommax
@@ -129,19 +128,19 @@ Module Animation
 
                     ' While dragging, pitch stops at ±80 only in the direction that would pass the
                     ' limit. Once released, any overshoot is clamped back.
-                    If rotate2 > 80 And mousey > 0 Then
+                    If camerapitch > 80 And mousey > 0 Then
                     Else
-                        If rotate2 < -80 And mousey < 0 Then
-                        Else : rotate2 = rotate2 + (mousey / 30)
+                        If camerapitch < -80 And mousey < 0 Then
+                        Else : camerapitch = camerapitch + (mousey / 30)
                         End If
                     End If
 
-                    rotate = rotate + (mousex / 30)
+                    camerayaw = camerayaw + (mousex / 30)
                 Else
-                    If rotate2 > 80 Then rotate2 = 80
-                    If rotate2 < -80 Then rotate2 = -80
+                    If camerapitch > 80 Then camerapitch = 80
+                    If camerapitch < -80 Then camerapitch = -80
                 End If
-                np = tvMath.MoveAroundPoint(ot, zzoom, rotate, -rotate2)
+                np = tvMath.MoveAroundPoint(ot, zzoom, camerayaw, -camerapitch)
 
                 AniCam.SetPosition(np.x, np.y, np.z)
                 AniCam.SetLookAt(ot.x, ot.y, ot.z)
@@ -157,7 +156,7 @@ Module Animation
 
         Dim difx, dify, moveDistance As Single
         Dim tmd, moveX, moveY, moveZ As TV_3DVECTOR
-        Dim yRotation, rotation As TV_3DQUATERNION
+        Dim rotation As TV_3DQUATERNION
         If anidowned = True Then
 
             If msphere.connectid <> 0 Or msphere.connectedparticle <> 0 Then
@@ -165,9 +164,9 @@ Module Animation
                     ' Move distance grows with camera distance. For example, 100 pixels of drag at
                     ' zzoom 200 gives 100 * (200 / 100) / 50 = 4 units. Rotation uses the raw
                     ' pixel offset in difx instead.
-                    moveDistance = (tmpMouseX - stuff.stx) * (zzoom / 100) / 50
-                    dify = (tmpMouseY - stuff.sty) * (zzoom / 100) / 50
-                    difx = tmpMouseX - stuff.stx
+                    moveDistance = (cursorx - stuff.stx) * (zzoom / 100) / 50
+                    dify = (cursory - stuff.sty) * (zzoom / 100) / 50
+                    difx = cursorx - stuff.stx
                     ' The drag offset is always measured from the drag start point (stx, sty), so
                     ' the part is first reset to the pose saved by setbase and then the whole
                     ' offset is applied again. Skipping the reset would add the offset again on
@@ -217,10 +216,10 @@ Module Animation
                             End If
 
                         Case "csy"
-                            yRotation = stuff.Rotateify(globals.Vector3(0, difx, 0))
+                            rotation = stuff.Rotateify(globals.Vector3(0, difx, 0))
                             If msphere.connectedparticle = 0 Then
-                                stuff.RotateSelected(yRotation)
-                            Else : Effectparticles.RotateSelectedParticle(yRotation)
+                                stuff.RotateSelected(rotation)
+                            Else : Effectparticles.RotateSelectedParticle(rotation)
                             End If
                         Case "csz"
                             rotation = stuff.Rotateify(globals.Vector3(0, 0, difx))
@@ -242,16 +241,16 @@ afterDragMove:
             For Each emm As KeyValuePair(Of Integer, Emit) In Effectparticles.Particles
                 emm.Value.emesh.Enable(False)
             Next
-            CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, 1, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
+            CollisionResult = Scene.MousePick(cursorx, cursory, CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
             For Each emm As KeyValuePair(Of Integer, Emit) In Effectparticles.Particles
                 emm.Value.emesh.Enable(True)
             Next
-            If CollisionResult.IsCollision = False Then CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, 9, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
+            If CollisionResult.IsCollision = False Then CollisionResult = Scene.MousePick(cursorx, cursory, 9, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
 
             If CollisionResult.IsCollision Then
                 If CollisionResult.GetCollisionObjectType = CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH Then
-                    stuff.stx = tmpMouseX
-                    stuff.sty = tmpMouseY
+                    stuff.stx = cursorx
+                    stuff.sty = cursory
                     Dim hitName As String
                     hitName = CollisionResult.GetCollisionMesh.GetMeshName
                     ' Only a hit mesh whose name is not a particle key starts a drag. Its name
@@ -280,7 +279,7 @@ afterDragMove:
                 ' The gizmo sphere is hidden only for this pick so the click reaches the actor or
                 ' emitter behind it. Its earlier visibility is restored afterwards.
                 stuff.msphere.Visable = False
-                CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, 9, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
+                CollisionResult = Scene.MousePick(cursorx, cursory, 9, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
                 stuff.msphere.Visable = wasVisible
                 If CollisionResult.IsCollision Then
                     If CollisionResult.GetCollisionObjectType = CONST_TV_OBJECT_TYPE.TV_OBJECT_ACTOR Then
@@ -670,7 +669,7 @@ skip:
                 Try
                     ee.Value.TurnToMesh()
                     ee.Value.mesh.SetMeshName("AniMesh")
-                    ee.Value.mesh.SetShader(shadem)
+                    ee.Value.mesh.SetShader(meshshader)
                     ee.Value.mesh.Enable(False)
                 Catch ex As Exception
                 End Try

@@ -11,7 +11,7 @@ Public Class Emit
     ''' An upper bound of 3 gives four keyframes.
     ''' </summary>
     Public eframes(3) As TV_PARTICLE_KEYFRAME
-    Public I As Integer
+    Public emitterid As Integer
     Public Index As Integer
     Dim direction, emitterpos, randomness As TV_3DVECTOR
     Public pow, rad, wei, lif, max, spe As Single
@@ -39,11 +39,11 @@ Public Class Emit
     End Sub
 
     Public Sub New()
-        I = partie.CreateEmitter(CONST_TV_EMITTERTYPE.TV_EMITTER_BILLBOARD, 50)
+        emitterid = partie.CreateEmitter(CONST_TV_EMITTERTYPE.TV_EMITTER_BILLBOARD, 50)
         emesh = Scene.CreateMeshBuilder()
         emesh.CreateSphere(20)
         pnode = Scene.CreateNode
-        partie.AttachTo(I, CONST_TV_NODETYPE.TV_NODETYPE_NODE, pnode.GetIndex, 0)
+        partie.AttachTo(emitterid, CONST_TV_NODETYPE.TV_NODETYPE_NODE, pnode.GetIndex, 0)
         ' ParticleCount only grows here, so each emitter gets a key that earlier ones have not
         ' used.
         ParticleCount += 1
@@ -72,7 +72,7 @@ Public Class Emit
         emesh.CreateSphere(20)
 
         pnode = Scene.CreateNode
-        partie.AttachTo(I, CONST_TV_NODETYPE.TV_NODETYPE_NODE, pnode.GetIndex, 0)
+        partie.AttachTo(emitterid, CONST_TV_NODETYPE.TV_NODETYPE_NODE, pnode.GetIndex, 0)
         ParticleCount += 1
         Index = ParticleCount
         Particles.Add(ParticleCount, Me)
@@ -102,10 +102,10 @@ Public Class Emit
             SyncLock Particles
                 msphere.ConnectToParticle(0)
                 ' The emitter and the mesh are detached before they are destroyed.
-                partie.AttachTo(I, CONST_TV_NODETYPE.TV_NODETYPE_NONE, 0, 0)
+                partie.AttachTo(emitterid, CONST_TV_NODETYPE.TV_NODETYPE_NONE, 0, 0)
                 emesh.AttachTo(CONST_TV_NODETYPE.TV_NODETYPE_NONE, 0, 0)
                 Particles.Remove(Index)
-                partie.DestroyEmitter(I)
+                partie.DestroyEmitter(emitterid)
                 emesh.Destroy()
             End SyncLock
         End SyncLock
@@ -180,7 +180,7 @@ Public Class Emit
     End Sub
     Public Sub ApplyEmit()
 
-        partie.DestroyEmitter(I)
+        partie.DestroyEmitter(emitterid)
         texture = MakerDisplay.ListBox6.SelectedItem
         surf = MakerDisplay.CheckBox4.Checked
         loo = MakerDisplay.CheckBox5.Checked
@@ -230,25 +230,25 @@ Public Class Emit
         eframes(2).fKey = lif - (lif / 5)
         eframes(3).fKey = lif
         Dim textureid As Integer = TextureFactory.LoadTexture(AppPath & "\DDS\particles\" & texture, texture, -1, -1, CONST_TV_COLORKEY.TV_COLORKEY_USE_ALPHA_CHANNEL)
-        I = partie.CreateEmitter(CONST_TV_EMITTERTYPE.TV_EMITTER_BILLBOARD, max)
+        emitterid = partie.CreateEmitter(CONST_TV_EMITTERTYPE.TV_EMITTER_BILLBOARD, max)
         ' tempsc still holds the last keyframe size here, so the billboard size comes from the
         ' fourth size box.
-        partie.SetBillboard(I, textureid, tempsc, tempsc)
-        partie.SetEmitterPosition(I, emitterpos)
-        partie.SetEmitterDirection(I, True, direction, randomness)
-        partie.SetEmitterPower(I, pow, lif)
-        partie.SetEmitterSpeed(I, spe)
-        partie.SetEmitterLooping(I, loo)
+        partie.SetBillboard(emitterid, textureid, tempsc, tempsc)
+        partie.SetEmitterPosition(emitterid, emitterpos)
+        partie.SetEmitterDirection(emitterid, True, direction, randomness)
+        partie.SetEmitterPower(emitterid, pow, lif)
+        partie.SetEmitterSpeed(emitterid, spe)
+        partie.SetEmitterLooping(emitterid, loo)
         If surf = False Then
-            partie.SetEmitterShape(I, CONST_TV_EMITTERSHAPE.TV_EMITTERSHAPE_POINT)
+            partie.SetEmitterShape(emitterid, CONST_TV_EMITTERSHAPE.TV_EMITTERSHAPE_POINT)
         Else
-            partie.SetEmitterShape(I, CONST_TV_EMITTERSHAPE.TV_EMITTERSHAPE_SPHERESURFACE)
+            partie.SetEmitterShape(emitterid, CONST_TV_EMITTERSHAPE.TV_EMITTERSHAPE_SPHERESURFACE)
         End If
-        partie.SetEmitterSphereRadius(I, rad)
-        partie.SetEmitterGravity(I, True, globals.Vector3(0, wei, 0))
+        partie.SetEmitterSphereRadius(emitterid, rad)
+        partie.SetEmitterGravity(emitterid, True, globals.Vector3(0, wei, 0))
         ' The count of 4 matches the four entries of eframes.
-        partie.SetParticleKeyFrames(I, 6, 4, eframes)
-        partie.AttachTo(I, CONST_TV_NODETYPE.TV_NODETYPE_NODE, pnode.GetIndex, 0, False)
+        partie.SetParticleKeyFrames(emitterid, 6, 4, eframes)
+        partie.AttachTo(emitterid, CONST_TV_NODETYPE.TV_NODETYPE_NODE, pnode.GetIndex, 0, False)
     End Sub
     Public Sub GetEmit()
         MakerDisplay.ListBox6.SelectedItem = texture
@@ -379,22 +379,22 @@ Public Class Emit
         eframes(3).fKey = lif
         Dim textureid As Integer = TextureFactory.LoadTexture(AppPath & "\DDS\particles\" & texture, texture, -1, -1, CONST_TV_COLORKEY.TV_COLORKEY_USE_ALPHA_CHANNEL)
 
-        I = partie.CreateEmitter(CONST_TV_EMITTERTYPE.TV_EMITTER_BILLBOARD, max)
+        emitterid = partie.CreateEmitter(CONST_TV_EMITTERTYPE.TV_EMITTER_BILLBOARD, max)
         ' As in ApplyEmit, the billboard size is the last keyframe size, from field 29.
-        partie.SetBillboard(I, textureid, tempsc, tempsc)
-        partie.SetEmitterPosition(I, emitterpos)
-        partie.SetEmitterDirection(I, True, direction, randomness)
-        partie.SetEmitterPower(I, pow, lif)
-        partie.SetEmitterSpeed(I, spe)
-        partie.SetEmitterLooping(I, loo)
+        partie.SetBillboard(emitterid, textureid, tempsc, tempsc)
+        partie.SetEmitterPosition(emitterid, emitterpos)
+        partie.SetEmitterDirection(emitterid, True, direction, randomness)
+        partie.SetEmitterPower(emitterid, pow, lif)
+        partie.SetEmitterSpeed(emitterid, spe)
+        partie.SetEmitterLooping(emitterid, loo)
         If surf = False Then
-            partie.SetEmitterShape(I, CONST_TV_EMITTERSHAPE.TV_EMITTERSHAPE_POINT)
+            partie.SetEmitterShape(emitterid, CONST_TV_EMITTERSHAPE.TV_EMITTERSHAPE_POINT)
         Else
-            partie.SetEmitterShape(I, CONST_TV_EMITTERSHAPE.TV_EMITTERSHAPE_SPHERESURFACE)
+            partie.SetEmitterShape(emitterid, CONST_TV_EMITTERSHAPE.TV_EMITTERSHAPE_SPHERESURFACE)
         End If
-        partie.SetEmitterSphereRadius(I, rad)
-        partie.SetEmitterGravity(I, True, globals.Vector3(0, wei, 0))
-        partie.SetParticleKeyFrames(I, 6, 4, eframes)
+        partie.SetEmitterSphereRadius(emitterid, rad)
+        partie.SetEmitterGravity(emitterid, True, globals.Vector3(0, wei, 0))
+        partie.SetParticleKeyFrames(emitterid, 6, 4, eframes)
     End Sub
 
 End Class

@@ -3,8 +3,8 @@ Imports System.Windows.Forms
 Imports System.Math
 
 Module Input
-    Public rotate As Single = 45
-    Public rotate2 As Single = 45
+    Public camerayaw As Single = 45
+    Public camerapitch As Single = 45
     Public zzoom As Short = 200
     Public zzoommin As Single = 100
     Public zzoommax As Single = 2000
@@ -26,8 +26,8 @@ Module Input
     Public campos As TV_3DVECTOR
 
     Public wheelold As Integer
-    Public tmpMouseY As Integer
-    Public tmpMouseX As Integer
+    Public cursory As Integer
+    Public cursorx As Integer
     Public mousex As Integer
     Public mousey As Integer
     Public wheel As Integer
@@ -80,7 +80,7 @@ Module Input
         Try
             InputEngine.SetMouseSensitivity(10)
             ' The absolute cursor position is what every MousePick uses.
-            InputEngine.GetAbsMouseState(tmpMouseX, tmpMouseY, button1, button2, button3, button4, wheel)
+            InputEngine.GetAbsMouseState(cursorx, cursory, button1, button2, button3, button4, wheel)
             InputEngine.GetMouseState(mousex, mousey)
             ' ClickUp is called only here. Other handlers read globalclickup, because a second
             ' call would find MB1 already cleared.
@@ -358,7 +358,7 @@ Module Input
                         groundobject.Enable(True)
                     End If
                     msphere.Visable = False
-                    CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, 9, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
+                    CollisionResult = Scene.MousePick(cursorx, cursory, 9, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
                     Objects(selectedobject).Toggle(True)
                     groundobject.Enable(False)
 
@@ -445,7 +445,7 @@ Module Input
                     groundobject.Enable(True)
                 End If
                 msphere.Visable = False
-                CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, 9, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
+                CollisionResult = Scene.MousePick(cursorx, cursory, 9, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
                 groundobject.Enable(False)
                 msphere.Visable = True
 
@@ -559,9 +559,9 @@ Module Input
     Public Function Collide() As Boolean
         ' Because the second pick runs only on a miss, a bone in front of or behind a part always
         ' wins. The result stays in CollisionResult for the callers.
-        CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING) 'test for the bones first
+        CollisionResult = Scene.MousePick(cursorx, cursory, CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING) 'test for the bones first
         If CollisionResult.IsCollision = False Then
-            CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, CONST_TV_OBJECT_TYPE.TV_OBJECT_ACTOR, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
+            CollisionResult = Scene.MousePick(cursorx, cursory, CONST_TV_OBJECT_TYPE.TV_OBJECT_ACTOR, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
         End If
         Collide = CollisionResult.IsCollision
     End Function

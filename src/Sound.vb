@@ -24,7 +24,7 @@ Module Sound
     Public Soundset As Boolean
     Public soundfile As String
     Public framenum As Integer
-    Public l As SecondaryBuffer
+    Public soundbuffer As SecondaryBuffer
 
     Public freq As Single
     Public Volume As Single
@@ -45,7 +45,7 @@ Module Sound
         ' Volume is always stored, so a buffer loaded later by setsoundfile picks it up.
         If Soundset = True Then
 
-            l.Volume = CInt(v)
+            soundbuffer.Volume = CInt(v)
 
         End If
 
@@ -68,9 +68,9 @@ Module Sound
 
         If Not fname Is Nothing And fname <> "" Then
 
-            l = New SecondaryBuffer(My.Application.Info.DirectoryPath & "\data\sfx\" + fname, MusicDisc, SoundDev)
+            soundbuffer = New SecondaryBuffer(My.Application.Info.DirectoryPath & "\data\sfx\" + fname, MusicDisc, SoundDev)
 
-            l.Volume = CInt(Volume)
+            soundbuffer.Volume = CInt(Volume)
 
             Soundset = True
 
@@ -84,7 +84,7 @@ Module Sound
 
         If Soundset = True Then
 
-            l.Play(0, BufferPlayFlags.Default)
+            soundbuffer.Play(0, BufferPlayFlags.Default)
 
         End If
 
@@ -95,7 +95,7 @@ Module Sound
         Dim stat As BufferStatus
         If Soundset = False Then Exit Sub
 
-        stat = l.Status
+        stat = soundbuffer.Status
 
         If stat.Playing = False Then
 

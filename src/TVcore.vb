@@ -32,7 +32,7 @@ Module TVcore
     Public selmat, mats, mat2 As Integer
     Public sky1, sky2, sky3 As Integer
     Public currentsky As Integer
-    Public shadey, shadem As TVShader
+    Public actorshader, meshshader As TVShader
     Public wid, hgt As Short
     Public mreset As TV_3DMATRIX
     Public CHelper As TVMesh
@@ -174,15 +174,15 @@ Module TVcore
         Effect.InitGlowEffect(RenderSurface) 'applies glow effect to render surface, could also have edgy effect
         Effect.SetGlowParameters(globals.TVColor(1.0, 1.0, 1.0, 1.0), 0.9, 1) 'sets the glow effect, color, brightness, radius
 
-        shadem = Scene.CreateShader("mesh")
-        shadem.CreateFromEffectFile(AppPath + "\data\8bit.fx")
-        shadem.SetTechnique("rendermesh")
-        shadey = Scene.CreateShader("actor")
-        shadey.CreateFromEffectFile(AppPath + "\data\8bit.fx")
+        meshshader = Scene.CreateShader("mesh")
+        meshshader.CreateFromEffectFile(AppPath + "\data\8bit.fx")
+        meshshader.SetTechnique("rendermesh")
+        actorshader = Scene.CreateShader("actor")
+        actorshader.CreateFromEffectFile(AppPath + "\data\8bit.fx")
         ' The actor shader reads RenderSurface as its "Depth" texture, so RenderSurface must exist
         ' before this line.
-        shadey.SetEffectParamTexture("Depth", RenderSurface.GetTexture)
-        shadey.SetTechnique("renderactor")
+        actorshader.SetEffectParamTexture("Depth", RenderSurface.GetTexture)
+        actorshader.SetTechnique("renderactor")
 
     End Sub
     Public Sub IntMaterials()
@@ -514,27 +514,27 @@ Module TVcore
             If button2 Then
                 ' While dragging beyond ±80, pitch can still move back toward the middle but not
                 ' further out. Each mouse unit turns 1/30 of a degree.
-                If (rotate2 > 80 And mousey > 0) Then
+                If (camerapitch > 80 And mousey > 0) Then
 
 
-                ElseIf (rotate2 < -80 And mousey < 0) Then
+                ElseIf (camerapitch < -80 And mousey < 0) Then
 
                 Else
-                    rotate2 = rotate2 + mousey / 30
+                    camerapitch = camerapitch + mousey / 30
                 End If
-                rotate = rotate + mousex / 30
+                camerayaw = camerayaw + mousex / 30
 
             Else
                 ' When not dragging, pitch is clamped to -80..90, which allows more on the upper
                 ' side than dragging does.
-                If rotate2 > 90 Then
-                    rotate2 = 90
+                If camerapitch > 90 Then
+                    camerapitch = 90
                 End If
-                If rotate2 < -80 Then
-                    rotate2 = -80
+                If camerapitch < -80 Then
+                    camerapitch = -80
                 End If
             End If
-            current = tvMath.MoveAroundPoint(target, zzoom, rotate, -rotate2)
+            current = tvMath.MoveAroundPoint(target, zzoom, camerayaw, -camerapitch)
             Camera.SetViewFrustum(15, 30000)
             Camera.SetPosition(current.x, current.y, current.z)
             Camera.SetLookAt(target.x, target.y, target.z)

@@ -36,7 +36,7 @@ Module materials
         matsphere.SetTexture(blanktexture)
         ' The blank texture is also the starting selected texture.
         seltexture = blanktexture
-        matsphere.SetShader(shadem)
+        matsphere.SetShader(meshshader)
 
         matcam.SetPosition(2.5, 1, 0)
         matcam.LookAtMesh(matsphere)

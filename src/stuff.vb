@@ -53,10 +53,10 @@ Public Module stuff
             Dim scaleStep As TV_3DVECTOR
             ' Zoom-scaled drag distance. Example: 100 px right at zzoom 100 gives 100 * 1 / 50 = 2
             ' units.
-            slidescrx = ((Input.tmpMouseX - stx) * (Input.zzoom / 100)) / 50
-            slidescry = ((Input.tmpMouseY - sty) * (Input.zzoom / 100)) / 50
+            slidescrx = ((Input.cursorx - stx) * (Input.zzoom / 100)) / 50
+            slidescry = ((Input.cursory - sty) * (Input.zzoom / 100)) / 50
             ' Rotation uses the raw pixel distance, not scaled by zoom.
-            move2screenx = Input.tmpMouseX - stx
+            move2screenx = Input.cursorx - stx
             If boneid = 0 Then
                 ' Drags are measured from the mouse-down point, so the object goes back to its
                 ' base first. Without this the offset would pile up every frame.
@@ -115,8 +115,8 @@ Public Module stuff
 
 
                         ' Drag start point. All later offsets are measured from here.
-                        stx = Input.tmpMouseX
-                        sty = Input.tmpMouseY
+                        stx = Input.cursorx
+                        sty = Input.cursory
 
                         Dim tname As String = TVcore.CollisionResult.GetCollisionMesh().GetMeshName()
                         ' Meshes named with a leading "b" never start a drag. The mesh name

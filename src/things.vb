@@ -113,7 +113,7 @@ Public Class things
         actor.SetBlendingMode(CONST_TV_BLENDINGMODE.TV_BLEND_ALPHA)
         actor.SetLightingMode(CONST_TV_LIGHTINGMODE.TV_LIGHTING_NONE)
         actor.Update()
-        actor.SetShader(TVcore.shadey)
+        actor.SetShader(TVcore.actorshader)
         ' Quaternion is a property, so VB passes a temporary and writes the identity back through
         ' the setter, which normalizes it and pushes it to the actor.
         TVcore.tvMath.TVQuaternionRotationYawPitchRoll(Quaternion, 0, 0, 0)
@@ -166,7 +166,7 @@ Public Class things
         End If
         baseboneadd()
         setbase()
-        actor.SetShader(TVcore.shadey)
+        actor.SetShader(TVcore.actorshader)
         setBoneScaler()
     End Sub
     Public Property Texture() As Integer

@@ -10,7 +10,7 @@ Public Class AnimationTests
     Private Shared Sub ClickView(ByVal x As Single, ByVal y As Single, Optional ByVal dx As Integer = 0)
         MakerApp.PointAt(x, y)
         Input.button1 = True : AnimationInput()
-        Input.tmpMouseX += dx : AnimationInput()
+        Input.cursorx += dx : AnimationInput()
         Input.button1 = False : Input.globalclickup = True : AnimationInput() : Input.globalclickup = False
     End Sub
 
@@ -131,18 +131,18 @@ Public Class AnimationTests
                          TVcore.tlapse = 200
                          Dim plays As Integer = 0
                          For i = 1 To 100
-                             Dim was As Integer = PlaybackFrame, buffer As Microsoft.DirectX.DirectSound.SecondaryBuffer = Sound.l
+                             Dim was As Integer = PlaybackFrame, buffer As Microsoft.DirectX.DirectSound.SecondaryBuffer = Sound.soundbuffer
                              PlaybackUpdate()
                              If PlaybackFrame <> was And PlaybackFrame = 2 Then
-                                 Assert.NotSame(buffer, Sound.l)
-                                 Assert.EndsWith("blip.wav", Sound.l.FileName)
-                                 Assert.True(Sound.l.Status.Playing)
+                                 Assert.NotSame(buffer, Sound.soundbuffer)
+                                 Assert.EndsWith("blip.wav", Sound.soundbuffer.FileName)
+                                 Assert.True(Sound.soundbuffer.Status.Playing)
                                  plays += 1
                                  If plays = 2 Then Exit For
                                  setsoundfile("blip.wav")
                              ElseIf PlaybackFrame <> was Then
-                                 Assert.Same(buffer, Sound.l)
-                                 Assert.False(Sound.l.Status.Playing)
+                                 Assert.Same(buffer, Sound.soundbuffer)
+                                 Assert.False(Sound.soundbuffer.Status.Playing)
                              End If
                          Next
                          Assert.Equal(2, plays)
