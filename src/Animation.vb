@@ -115,8 +115,9 @@ Module Animation
             If onscreen = True Then
                 Dim ot, np, a As TV_3DVECTOR
                 ot = globals.Vector3(0, FocusHeight, 0)
-                ' Orbits the point at FocusHeight on the y axis, zzoom away.
-                np = tvMath.MoveAroundPoint(ot, zzoom, camerayaw, -camerapitch)
+                ' Orbits the point at FocusHeight on the y axis. zzoom is distance, rotate is yaw
+                ' and rotate2 is pitch.
+                np = tvMath.MoveAroundPoint(ot, zzoom, rotate, -rotate2)
                 a = AniCam.GetPosition
                 If zzoom > zzoommax Then
                     zzoom = zzoommax
@@ -128,19 +129,19 @@ Module Animation
 
                     ' While dragging, pitch stops at ±80 only in the direction that would pass the
                     ' limit. Once released, any overshoot is clamped back.
-                    If camerapitch > 80 And mousey > 0 Then
+                    If rotate2 > 80 And mousey > 0 Then
                     Else
-                        If camerapitch < -80 And mousey < 0 Then
-                        Else : camerapitch = camerapitch + (mousey / 30)
+                        If rotate2 < -80 And mousey < 0 Then
+                        Else : rotate2 = rotate2 + (mousey / 30)
                         End If
                     End If
 
-                    camerayaw = camerayaw + (mousex / 30)
+                    rotate = rotate + (mousex / 30)
                 Else
-                    If camerapitch > 80 Then camerapitch = 80
-                    If camerapitch < -80 Then camerapitch = -80
+                    If rotate2 > 80 Then rotate2 = 80
+                    If rotate2 < -80 Then rotate2 = -80
                 End If
-                np = tvMath.MoveAroundPoint(ot, zzoom, camerayaw, -camerapitch)
+                np = tvMath.MoveAroundPoint(ot, zzoom, rotate, -rotate2)
 
                 AniCam.SetPosition(np.x, np.y, np.z)
                 AniCam.SetLookAt(ot.x, ot.y, ot.z)
@@ -164,9 +165,9 @@ Module Animation
                     ' Move distance grows with camera distance. For example, 100 pixels of drag at
                     ' zzoom 200 gives 100 * (200 / 100) / 50 = 4 units. Rotation uses the raw
                     ' pixel offset in difx instead.
-                    moveDistance = (cursorx - stuff.stx) * (zzoom / 100) / 50
-                    dify = (cursory - stuff.sty) * (zzoom / 100) / 50
-                    difx = cursorx - stuff.stx
+                    moveDistance = (tmpMouseX - stuff.stx) * (zzoom / 100) / 50
+                    dify = (tmpMouseY - stuff.sty) * (zzoom / 100) / 50
+                    difx = tmpMouseX - stuff.stx
                     ' The drag offset is always measured from the drag start point (stx, sty), so
                     ' the part is first reset to the pose saved by setbase and then the whole
                     ' offset is applied again. Skipping the reset would add the offset again on
@@ -241,16 +242,16 @@ afterDragMove:
             For Each emm As KeyValuePair(Of Integer, Emit) In Effectparticles.Particles
                 emm.Value.emesh.Enable(False)
             Next
-            CollisionResult = Scene.MousePick(cursorx, cursory, CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
+            CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
             For Each emm As KeyValuePair(Of Integer, Emit) In Effectparticles.Particles
                 emm.Value.emesh.Enable(True)
             Next
-            If CollisionResult.IsCollision = False Then CollisionResult = Scene.MousePick(cursorx, cursory, 9, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
+            If CollisionResult.IsCollision = False Then CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, 9, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
 
             If CollisionResult.IsCollision Then
                 If CollisionResult.GetCollisionObjectType = CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH Then
-                    stuff.stx = cursorx
-                    stuff.sty = cursory
+                    stuff.stx = tmpMouseX
+                    stuff.sty = tmpMouseY
                     Dim hitName As String
                     hitName = CollisionResult.GetCollisionMesh.GetMeshName
                     ' Only a hit mesh whose name is not a particle key starts a drag. Its name
@@ -279,7 +280,7 @@ afterDragMove:
                 ' The gizmo sphere is hidden only for this pick so the click reaches the actor or
                 ' emitter behind it. Its earlier visibility is restored afterwards.
                 stuff.msphere.Visable = False
-                CollisionResult = Scene.MousePick(cursorx, cursory, 9, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
+                CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, 9, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
                 stuff.msphere.Visable = wasVisible
                 If CollisionResult.IsCollision Then
                     If CollisionResult.GetCollisionObjectType = CONST_TV_OBJECT_TYPE.TV_OBJECT_ACTOR Then
@@ -447,9 +448,9 @@ afterDragMove:
         Dim nexttext As String             ' Used to iterate through file one line at a time.
         Dim linestring() As String           ' Holds each line.
         If filestring <> "none" Then
-            Dim reader As New StringReader(filestring)
-            While reader.Peek() >= 0 ' Begin file read loop.
-                nexttext = reader.ReadLine()
+            Dim txt As New StringReader(filestring)
+            While txt.Peek() >= 0 ' Begin file read loop.
+                nexttext = txt.ReadLine()
                 If nexttext = "" Then GoTo skip
                 If nexttext = "none" Then GoTo skip
                 linestring = nexttext.Split(":"c)
@@ -502,7 +503,7 @@ afterDragMove:
                 End If
 skip:
             End While
-            reader.Close()
+            txt.Close()
         End If
         ' Pushes the loaded data into the scene and the UI.
         getFrame(CurrentFrame)

@@ -24,7 +24,7 @@ Module Effectparticles
     Public Sub ParticleInput()
         If Input.globalclickup Then
             ' Val of a non-numeric name gives 0; selectparticle ignores keys it does not hold.
-            Maker.TVcore.CollisionResult = Maker.TVcore.Scene.MousePick(Input.cursorx, Input.cursory, CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
+            Maker.TVcore.CollisionResult = Maker.TVcore.Scene.MousePick(Input.tmpMouseX, Input.tmpMouseY, CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
             If Maker.TVcore.CollisionResult.IsCollision Then
                 selectparticle(Val(Maker.TVcore.CollisionResult.GetCollisionMesh.GetMeshName))
             End If
@@ -33,10 +33,10 @@ Module Effectparticles
         If stuff.downed And Not selectedparticle = Nothing And Particles.ContainsKey(selectedparticle) And Not stuff.action = "" Then
             ' Drag distance is scaled by zoom, for example 100 px at zzoom 100 gives 100 * 1 / 50
             ' = 2 units.
-            Dim dragx As Single = CType((Input.cursorx - stuff.stx) * (Input.zzoom / 100) / 50, Single)
-            Dim dragy As Single = CType((Input.cursory - stuff.sty) * (Input.zzoom / 100) / 50, Single)
+            Dim dragx As Single = CType((Input.tmpMouseX - stuff.stx) * (Input.zzoom / 100) / 50, Single)
+            Dim dragy As Single = CType((Input.tmpMouseY - stuff.sty) * (Input.zzoom / 100) / 50, Single)
             ' Rotation uses the raw pixel distance, not zoom-scaled.
-            Dim vstep As Single = (Input.cursorx - stuff.stx)
+            Dim vstep As Single = (Input.tmpMouseX - stuff.stx)
             ' Each frame restores the pose saved at mouse-down and then applies the whole offset
             ' since the drag began, so the moves never add up frame on frame.
             Particles(selectedparticle).RestoreBase()
@@ -69,11 +69,11 @@ Module Effectparticles
 
 
         If Input.button1 And TVcore.onscreen Then
-            TVcore.CollisionResult = TVcore.Scene.MousePick(Input.cursorx, Input.cursory, CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH, 3)
+            TVcore.CollisionResult = TVcore.Scene.MousePick(Input.tmpMouseX, Input.tmpMouseY, CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH, 3)
             If Not stuff.downed Then
                 If TVcore.CollisionResult.IsCollision() Then
-                    stuff.stx = Input.cursorx
-                    stuff.sty = Input.cursory
+                    stuff.stx = Input.tmpMouseX
+                    stuff.sty = Input.tmpMouseY
                     Dim s As String = TVcore.CollisionResult.GetCollisionMesh.GetMeshName
                     ' A hit mesh whose name is not a particle key becomes the drag action, which
                     ' the Select above matches against the axis names.
@@ -191,7 +191,7 @@ Module Effectparticles
                     monsterstuff.groundobject.Enable(True)
                     Dim wasvisible As Boolean = stuff.msphere.Visable
                     stuff.msphere.Visable = False
-                    TVcore.CollisionResult = TVcore.Scene.MousePick(Input.cursorx, Input.cursory, 9, 3)
+                    TVcore.CollisionResult = TVcore.Scene.MousePick(Input.tmpMouseX, Input.tmpMouseY, 9, 3)
                     stuff.msphere.Visable = wasvisible
 
 

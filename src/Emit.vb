@@ -11,7 +11,7 @@ Public Class Emit
     ''' An upper bound of 3 gives four keyframes.
     ''' </summary>
     Public eframes(3) As TV_PARTICLE_KEYFRAME
-    Public emitterid As Integer
+    Public I As Integer
     Public Index As Integer
     Dim direction, emitterpos, randomness As TV_3DVECTOR
     Public pow, rad, wei, lif, max, spe As Single
@@ -39,11 +39,11 @@ Public Class Emit
     End Sub
 
     Public Sub New()
-        emitterid = partie.CreateEmitter(CONST_TV_EMITTERTYPE.TV_EMITTER_BILLBOARD, 50)
+        I = partie.CreateEmitter(CONST_TV_EMITTERTYPE.TV_EMITTER_BILLBOARD, 50)
         emesh = Scene.CreateMeshBuilder()
         emesh.CreateSphere(20)
         pnode = Scene.CreateNode
-        partie.AttachTo(emitterid, CONST_TV_NODETYPE.TV_NODETYPE_NODE, pnode.GetIndex, 0)
+        partie.AttachTo(I, CONST_TV_NODETYPE.TV_NODETYPE_NODE, pnode.GetIndex, 0)
         ' ParticleCount only grows here, so each emitter gets a key that earlier ones have not
         ' used.
         ParticleCount += 1
@@ -72,7 +72,7 @@ Public Class Emit
         emesh.CreateSphere(20)
 
         pnode = Scene.CreateNode
-        partie.AttachTo(emitterid, CONST_TV_NODETYPE.TV_NODETYPE_NODE, pnode.GetIndex, 0)
+        partie.AttachTo(I, CONST_TV_NODETYPE.TV_NODETYPE_NODE, pnode.GetIndex, 0)
         ParticleCount += 1
         Index = ParticleCount
         Particles.Add(ParticleCount, Me)
@@ -102,10 +102,10 @@ Public Class Emit
             SyncLock Particles
                 msphere.ConnectToParticle(0)
                 ' The emitter and the mesh are detached before they are destroyed.
-                partie.AttachTo(emitterid, CONST_TV_NODETYPE.TV_NODETYPE_NONE, 0, 0)
+                partie.AttachTo(I, CONST_TV_NODETYPE.TV_NODETYPE_NONE, 0, 0)
                 emesh.AttachTo(CONST_TV_NODETYPE.TV_NODETYPE_NONE, 0, 0)
                 Particles.Remove(Index)
-                partie.DestroyEmitter(emitterid)
+                partie.DestroyEmitter(I)
                 emesh.Destroy()
             End SyncLock
         End SyncLock
@@ -180,7 +180,7 @@ Public Class Emit
     End Sub
     Public Sub ApplyEmit()
 
-        partie.DestroyEmitter(emitterid)
+        partie.DestroyEmitter(I)
         texture = MakerDisplay.ListBox6.SelectedItem
         surf = MakerDisplay.CheckBox4.Checked
         loo = MakerDisplay.CheckBox5.Checked
@@ -230,25 +230,25 @@ Public Class Emit
         eframes(2).fKey = lif - (lif / 5)
         eframes(3).fKey = lif
         Dim textureid As Integer = TextureFactory.LoadTexture(AppPath & "\DDS\particles\" & texture, texture, -1, -1, CONST_TV_COLORKEY.TV_COLORKEY_USE_ALPHA_CHANNEL)
-        emitterid = partie.CreateEmitter(CONST_TV_EMITTERTYPE.TV_EMITTER_BILLBOARD, max)
+        I = partie.CreateEmitter(CONST_TV_EMITTERTYPE.TV_EMITTER_BILLBOARD, max)
         ' tempsc still holds the last keyframe size here, so the billboard size comes from the
         ' fourth size box.
-        partie.SetBillboard(emitterid, textureid, tempsc, tempsc)
-        partie.SetEmitterPosition(emitterid, emitterpos)
-        partie.SetEmitterDirection(emitterid, True, direction, randomness)
-        partie.SetEmitterPower(emitterid, pow, lif)
-        partie.SetEmitterSpeed(emitterid, spe)
-        partie.SetEmitterLooping(emitterid, loo)
+        partie.SetBillboard(I, textureid, tempsc, tempsc)
+        partie.SetEmitterPosition(I, emitterpos)
+        partie.SetEmitterDirection(I, True, direction, randomness)
+        partie.SetEmitterPower(I, pow, lif)
+        partie.SetEmitterSpeed(I, spe)
+        partie.SetEmitterLooping(I, loo)
         If surf = False Then
-            partie.SetEmitterShape(emitterid, CONST_TV_EMITTERSHAPE.TV_EMITTERSHAPE_POINT)
+            partie.SetEmitterShape(I, CONST_TV_EMITTERSHAPE.TV_EMITTERSHAPE_POINT)
         Else
-            partie.SetEmitterShape(emitterid, CONST_TV_EMITTERSHAPE.TV_EMITTERSHAPE_SPHERESURFACE)
+            partie.SetEmitterShape(I, CONST_TV_EMITTERSHAPE.TV_EMITTERSHAPE_SPHERESURFACE)
         End If
-        partie.SetEmitterSphereRadius(emitterid, rad)
-        partie.SetEmitterGravity(emitterid, True, globals.Vector3(0, wei, 0))
+        partie.SetEmitterSphereRadius(I, rad)
+        partie.SetEmitterGravity(I, True, globals.Vector3(0, wei, 0))
         ' The count of 4 matches the four entries of eframes.
-        partie.SetParticleKeyFrames(emitterid, 6, 4, eframes)
-        partie.AttachTo(emitterid, CONST_TV_NODETYPE.TV_NODETYPE_NODE, pnode.GetIndex, 0, False)
+        partie.SetParticleKeyFrames(I, 6, 4, eframes)
+        partie.AttachTo(I, CONST_TV_NODETYPE.TV_NODETYPE_NODE, pnode.GetIndex, 0, False)
     End Sub
     Public Sub GetEmit()
         MakerDisplay.ListBox6.SelectedItem = texture
@@ -308,93 +308,93 @@ Public Class Emit
     ''' change together. A texture name containing ':' would shift every later field.
     ''' </summary>
     Public Function saveemmiter() As String
-        Dim line As String
+        Dim tempstring As String
         Dim tempcol As TV_COLOR
-        line = texture & ":"
-        line = line & (surf) & ":"
-        line = line & (loo) & ":"
-        line = line & (rad) & ":"
-        line = line & (lif) & ":"
-        line = line & (spe) & ":"
-        line = line & (wei) & ":"
-        line = line & (direction.x) & ":" & direction.y & ":" & direction.z & ":"
-        line = line & (randomness.x) & ":" & randomness.y & ":" & randomness.z & ":"
-        line = line & (pow) & ":"
+        tempstring = texture & ":"
+        tempstring = tempstring & (surf) & ":"
+        tempstring = tempstring & (loo) & ":"
+        tempstring = tempstring & (rad) & ":"
+        tempstring = tempstring & (lif) & ":"
+        tempstring = tempstring & (spe) & ":"
+        tempstring = tempstring & (wei) & ":"
+        tempstring = tempstring & (direction.x) & ":" & direction.y & ":" & direction.z & ":"
+        tempstring = tempstring & (randomness.x) & ":" & randomness.y & ":" & randomness.z & ":"
+        tempstring = tempstring & (pow) & ":"
 
         tempcol = eframes(0).cColor
-        line = line & (tempcol.r) & ":" & tempcol.g & ":" & tempcol.b & ":"
+        tempstring = tempstring & (tempcol.r) & ":" & tempcol.g & ":" & tempcol.b & ":"
         tempcol = eframes(1).cColor
-        line = line & (tempcol.r) & ":" & tempcol.g & ":" & tempcol.b & ":"
+        tempstring = tempstring & (tempcol.r) & ":" & tempcol.g & ":" & tempcol.b & ":"
         tempcol = eframes(2).cColor
-        line = line & (tempcol.r) & ":" & tempcol.g & ":" & tempcol.b & ":"
+        tempstring = tempstring & (tempcol.r) & ":" & tempcol.g & ":" & tempcol.b & ":"
         tempcol = eframes(3).cColor
-        line = line & (tempcol.r) & ":" & tempcol.g & ":" & tempcol.b & ":"
+        tempstring = tempstring & (tempcol.r) & ":" & tempcol.g & ":" & tempcol.b & ":"
 
-        line = line & (eframes(0).fSize.x) & ":"
-        line = line & (eframes(1).fSize.x) & ":"
-        line = line & (eframes(2).fSize.x) & ":"
-        line = line & (eframes(3).fSize.x) & ":"
-        line = line & (max) & ":"
+        tempstring = tempstring & (eframes(0).fSize.x) & ":"
+        tempstring = tempstring & (eframes(1).fSize.x) & ":"
+        tempstring = tempstring & (eframes(2).fSize.x) & ":"
+        tempstring = tempstring & (eframes(3).fSize.x) & ":"
+        tempstring = tempstring & (max) & ":"
         ' The position is the last field and has no trailing colon. This keeps the split count at
         ' 34.
-        line = line & (emitterpos.x) & ":" & emitterpos.y & ":" & emitterpos.z
+        tempstring = tempstring & (emitterpos.x) & ":" & emitterpos.y & ":" & emitterpos.z
 
 
-        Return line
+        Return tempstring
 
     End Function
-    Public Sub loademmiter(ByVal line As String)
-        Dim fields() As String
+    Public Sub loademmiter(ByVal loader As String)
+        Dim loadstring() As String
         ' Every index up to 33 is read, so a line with fewer fields throws.
-        fields = line.Split(CChar(":"))
-        texture = fields(0)
-        surf = CBool(fields(1))
-        loo = CBool(fields(2))
-        rad = CSng(fields(3))
-        lif = CSng(fields(4))
-        spe = CSng(fields(5))
-        wei = CSng(fields(6))
-        direction = globals.Vector3(CSng(fields(7)), CSng(fields(8)), CSng(fields(9)))
-        randomness = globals.Vector3(CSng(fields(10)), CSng(fields(11)), CSng(fields(12)))
-        pow = CSng(fields(13))
-        eframes(0).cColor = globals.TVColor(CSng(fields(14)), CSng(fields(15)), CSng(fields(16)), 0)
-        eframes(1).cColor = globals.TVColor(CSng(fields(17)), CSng(fields(18)), CSng(fields(19)), 1)
-        eframes(2).cColor = globals.TVColor(CSng(fields(20)), CSng(fields(21)), CSng(fields(22)), 1)
-        eframes(3).cColor = globals.TVColor(CSng(fields(23)), CSng(fields(24)), CSng(fields(25)), 0)
-        Dim tempsc As Single = CSng(fields(26))
+        loadstring = loader.Split(CChar(":"))
+        texture = loadstring(0)
+        surf = CBool(loadstring(1))
+        loo = CBool(loadstring(2))
+        rad = CSng(loadstring(3))
+        lif = CSng(loadstring(4))
+        spe = CSng(loadstring(5))
+        wei = CSng(loadstring(6))
+        direction = globals.Vector3(CSng(loadstring(7)), CSng(loadstring(8)), CSng(loadstring(9)))
+        randomness = globals.Vector3(CSng(loadstring(10)), CSng(loadstring(11)), CSng(loadstring(12)))
+        pow = CSng(loadstring(13))
+        eframes(0).cColor = globals.TVColor(CSng(loadstring(14)), CSng(loadstring(15)), CSng(loadstring(16)), 0)
+        eframes(1).cColor = globals.TVColor(CSng(loadstring(17)), CSng(loadstring(18)), CSng(loadstring(19)), 1)
+        eframes(2).cColor = globals.TVColor(CSng(loadstring(20)), CSng(loadstring(21)), CSng(loadstring(22)), 1)
+        eframes(3).cColor = globals.TVColor(CSng(loadstring(23)), CSng(loadstring(24)), CSng(loadstring(25)), 0)
+        Dim tempsc As Single = CSng(loadstring(26))
         eframes(0).fSize = globals.Vector3(tempsc, tempsc, tempsc)
-        tempsc = CSng(fields(27))
+        tempsc = CSng(loadstring(27))
         eframes(1).fSize = globals.Vector3(tempsc, tempsc, tempsc)
-        tempsc = CSng(fields(28))
+        tempsc = CSng(loadstring(28))
         eframes(2).fSize = globals.Vector3(tempsc, tempsc, tempsc)
-        tempsc = CSng(fields(29))
+        tempsc = CSng(loadstring(29))
         eframes(3).fSize = globals.Vector3(tempsc, tempsc, tempsc)
         ' The saved max particle count is read from field 30, after the sizes and before the
         ' position, so its place differs from the order of the form.
-        max = CSng(max & fields(30))
-        emitterpos = globals.Vector3(CSng(fields(31)), CSng(fields(32)), CSng(fields(33)))
+        max = CSng(max & loadstring(30))
+        emitterpos = globals.Vector3(CSng(loadstring(31)), CSng(loadstring(32)), CSng(loadstring(33)))
         eframes(0).fKey = 0
         eframes(1).fKey = lif / 5
         eframes(2).fKey = lif - (lif / 5)
         eframes(3).fKey = lif
         Dim textureid As Integer = TextureFactory.LoadTexture(AppPath & "\DDS\particles\" & texture, texture, -1, -1, CONST_TV_COLORKEY.TV_COLORKEY_USE_ALPHA_CHANNEL)
 
-        emitterid = partie.CreateEmitter(CONST_TV_EMITTERTYPE.TV_EMITTER_BILLBOARD, max)
+        I = partie.CreateEmitter(CONST_TV_EMITTERTYPE.TV_EMITTER_BILLBOARD, max)
         ' As in ApplyEmit, the billboard size is the last keyframe size, from field 29.
-        partie.SetBillboard(emitterid, textureid, tempsc, tempsc)
-        partie.SetEmitterPosition(emitterid, emitterpos)
-        partie.SetEmitterDirection(emitterid, True, direction, randomness)
-        partie.SetEmitterPower(emitterid, pow, lif)
-        partie.SetEmitterSpeed(emitterid, spe)
-        partie.SetEmitterLooping(emitterid, loo)
+        partie.SetBillboard(I, textureid, tempsc, tempsc)
+        partie.SetEmitterPosition(I, emitterpos)
+        partie.SetEmitterDirection(I, True, direction, randomness)
+        partie.SetEmitterPower(I, pow, lif)
+        partie.SetEmitterSpeed(I, spe)
+        partie.SetEmitterLooping(I, loo)
         If surf = False Then
-            partie.SetEmitterShape(emitterid, CONST_TV_EMITTERSHAPE.TV_EMITTERSHAPE_POINT)
+            partie.SetEmitterShape(I, CONST_TV_EMITTERSHAPE.TV_EMITTERSHAPE_POINT)
         Else
-            partie.SetEmitterShape(emitterid, CONST_TV_EMITTERSHAPE.TV_EMITTERSHAPE_SPHERESURFACE)
+            partie.SetEmitterShape(I, CONST_TV_EMITTERSHAPE.TV_EMITTERSHAPE_SPHERESURFACE)
         End If
-        partie.SetEmitterSphereRadius(emitterid, rad)
-        partie.SetEmitterGravity(emitterid, True, globals.Vector3(0, wei, 0))
-        partie.SetParticleKeyFrames(emitterid, 6, 4, eframes)
+        partie.SetEmitterSphereRadius(I, rad)
+        partie.SetEmitterGravity(I, True, globals.Vector3(0, wei, 0))
+        partie.SetParticleKeyFrames(I, 6, 4, eframes)
     End Sub
 
 End Class

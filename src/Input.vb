@@ -3,8 +3,8 @@ Imports System.Windows.Forms
 Imports System.Math
 
 Module Input
-    Public camerayaw As Single = 45
-    Public camerapitch As Single = 45
+    Public rotate As Single = 45
+    Public rotate2 As Single = 45
     Public zzoom As Short = 200
     Public zzoommin As Single = 100
     Public zzoommax As Single = 2000
@@ -26,8 +26,8 @@ Module Input
     Public campos As TV_3DVECTOR
 
     Public wheelold As Integer
-    Public cursory As Integer
-    Public cursorx As Integer
+    Public tmpMouseY As Integer
+    Public tmpMouseX As Integer
     Public mousex As Integer
     Public mousey As Integer
     Public wheel As Integer
@@ -80,7 +80,7 @@ Module Input
         Try
             InputEngine.SetMouseSensitivity(10)
             ' The absolute cursor position is what every MousePick uses.
-            InputEngine.GetAbsMouseState(cursorx, cursory, button1, button2, button3, button4, wheel)
+            InputEngine.GetAbsMouseState(tmpMouseX, tmpMouseY, button1, button2, button3, button4, wheel)
             InputEngine.GetMouseState(mousex, mousey)
             ' ClickUp is called only here. Other handlers read globalclickup, because a second
             ' call would find MB1 already cleared.
@@ -358,7 +358,7 @@ Module Input
                         groundobject.Enable(True)
                     End If
                     msphere.Visable = False
-                    CollisionResult = Scene.MousePick(cursorx, cursory, 9, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
+                    CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, 9, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
                     Objects(selectedobject).Toggle(True)
                     groundobject.Enable(False)
 
@@ -379,17 +379,17 @@ Module Input
                         If released = True Then
                             If CollisionResult.GetCollisionObjectType = CONST_TV_OBJECT_TYPE.TV_OBJECT_ACTOR Then 'if an object was selected,
                                 Dim selectnum As Integer
-                                Dim pose As PnQ
+                                Dim PnQ As PnQ
                                 selectnum = Val(CollisionResult.GetCollisionActor.GetName) 'connect to it
-                                pose = New PnQ
-                                pose.Position = Objects(selectedobject).Position
-                                pose.Quaternion = Objects(selectedobject).Quaternion
+                                PnQ = New PnQ
+                                PnQ.Position = Objects(selectedobject).Position
+                                PnQ.Quaternion = Objects(selectedobject).Quaternion
                                 ' The world pose is converted through RealativeLoc before
                                 ' ConnectTo, and that result is assigned after connecting.
-                                pose = RealativeLoc(Objects(selectnum), pose)
+                                PnQ = RealativeLoc(Objects(selectnum), PnQ)
                                 Objects(selectedobject).ConnectTo(Objects(selectnum))
-                                Objects(selectedobject).Quaternion = pose.Quaternion
-                                Objects(selectedobject).Position = pose.Position
+                                Objects(selectedobject).Quaternion = PnQ.Quaternion
+                                Objects(selectedobject).Position = PnQ.Position
                                 Objects(selectedobject).setbase()
 
                             Else
@@ -445,7 +445,7 @@ Module Input
                     groundobject.Enable(True)
                 End If
                 msphere.Visable = False
-                CollisionResult = Scene.MousePick(cursorx, cursory, 9, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
+                CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, 9, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
                 groundobject.Enable(False)
                 msphere.Visable = True
 
@@ -471,14 +471,14 @@ Module Input
                             Dim selectnum As Integer
 
                             selectnum = Val(CollisionResult.GetCollisionActor.GetName) 'connect to it
-                            Dim pose As PnQ
-                            pose = New PnQ
-                            pose.Position = Objects(wobjectcount).Position
-                            pose.Quaternion = Objects(wobjectcount).Quaternion
-                            pose = RealativeLoc(Objects(selectnum), pose)
+                            Dim PnQ As PnQ
+                            PnQ = New PnQ
+                            PnQ.Position = Objects(wobjectcount).Position
+                            PnQ.Quaternion = Objects(wobjectcount).Quaternion
+                            PnQ = RealativeLoc(Objects(selectnum), PnQ)
                             Objects(wobjectcount).ConnectTo(Objects(selectnum))
-                            Objects(wobjectcount).Position = pose.Position
-                            Objects(wobjectcount).Quaternion = pose.Quaternion
+                            Objects(wobjectcount).Position = PnQ.Position
+                            Objects(wobjectcount).Quaternion = PnQ.Quaternion
                             ' dohistory is set just before MakeChange so this placement becomes
                             ' exactly one undo step.
                             dohistory = True
@@ -559,9 +559,9 @@ Module Input
     Public Function Collide() As Boolean
         ' Because the second pick runs only on a miss, a bone in front of or behind a part always
         ' wins. The result stays in CollisionResult for the callers.
-        CollisionResult = Scene.MousePick(cursorx, cursory, CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING) 'test for the bones first
+        CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING) 'test for the bones first
         If CollisionResult.IsCollision = False Then
-            CollisionResult = Scene.MousePick(cursorx, cursory, CONST_TV_OBJECT_TYPE.TV_OBJECT_ACTOR, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
+            CollisionResult = Scene.MousePick(tmpMouseX, tmpMouseY, CONST_TV_OBJECT_TYPE.TV_OBJECT_ACTOR, CONST_TV_TESTTYPE.TV_TESTTYPE_ACCURATETESTING)
         End If
         Collide = CollisionResult.IsCollision
     End Function

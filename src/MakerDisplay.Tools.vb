@@ -325,14 +325,14 @@ Partial Public Class MakerDisplay
     End Sub
 
     Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button8.Click
-        camerayaw = 90
-        camerapitch = 89
+        rotate = 90
+        rotate2 = 89
     End Sub
 
     Private Sub Button36_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button36.Click
-        camerayaw = 180
+        rotate = 180
 
-        camerapitch = 0
+        rotate2 = 0
 
     End Sub
 

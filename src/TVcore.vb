@@ -514,27 +514,27 @@ Module TVcore
             If button2 Then
                 ' While dragging beyond ±80, pitch can still move back toward the middle but not
                 ' further out. Each mouse unit turns 1/30 of a degree.
-                If (camerapitch > 80 And mousey > 0) Then
+                If (rotate2 > 80 And mousey > 0) Then
 
 
-                ElseIf (camerapitch < -80 And mousey < 0) Then
+                ElseIf (rotate2 < -80 And mousey < 0) Then
 
                 Else
-                    camerapitch = camerapitch + mousey / 30
+                    rotate2 = rotate2 + mousey / 30
                 End If
-                camerayaw = camerayaw + mousex / 30
+                rotate = rotate + mousex / 30
 
             Else
                 ' When not dragging, pitch is clamped to -80..90, which allows more on the upper
                 ' side than dragging does.
-                If camerapitch > 90 Then
-                    camerapitch = 90
+                If rotate2 > 90 Then
+                    rotate2 = 90
                 End If
-                If camerapitch < -80 Then
-                    camerapitch = -80
+                If rotate2 < -80 Then
+                    rotate2 = -80
                 End If
             End If
-            current = tvMath.MoveAroundPoint(target, zzoom, camerayaw, -camerapitch)
+            current = tvMath.MoveAroundPoint(target, zzoom, rotate, -rotate2)
             Camera.SetViewFrustum(15, 30000)
             Camera.SetPosition(current.x, current.y, current.z)
             Camera.SetLookAt(target.x, target.y, target.z)

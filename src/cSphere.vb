@@ -185,23 +185,23 @@ Public Class csphere
 
     End Sub
 
-    Private isVisible As Boolean
+    Private v As Boolean
     ''' <summary>
     ''' Enables or disables all six marker meshes; render draws them only while this is True.
     ''' </summary>
     Public Property Visable() As Boolean
         Get
-            Return isVisible
+            Return v
         End Get
         Set(ByVal Value As Boolean)
-            isVisible = Value
-            x.Enable(isVisible)
-            y.Enable(isVisible)
-            z.Enable(isVisible)
+            v = Value
+            x.Enable(v)
+            y.Enable(v)
+            z.Enable(v)
 
-            csx.Enable(isVisible)
-            csy.Enable(isVisible)
-            csz.Enable(isVisible)
+            csx.Enable(v)
+            csy.Enable(v)
+            csz.Enable(v)
 
 
         End Set
@@ -211,7 +211,7 @@ Public Class csphere
     ''' </summary>
     Public Sub render()
         update()
-        If isVisible Then
+        If v Then
             x.Render()
             y.Render()
             z.Render()
@@ -229,21 +229,21 @@ Public Class csphere
         ' units gives scale 0.5 and 3200 gives 2. At zero distance the scale is 0.
         Dim tdist As Single = TVcore.tvMath.GetDistanceVec3D(sphere.GetWorldPosition(TVcore.globals.Vector3(0, 0, 0)), TVcore.Camera.GetPosition) / 1600
 
-        ' Both branches enable the six meshes only while Visable holds; render checks isVisible too.
+        ' Both branches enable the six meshes only while Visable holds; render checks v too.
         If conboneid <> 0 Then
-            x.Enable(isVisible)
-            y.Enable(isVisible)
-            z.Enable(isVisible)
-            csx.Enable(isVisible)
-            csy.Enable(isVisible)
-            csz.Enable(isVisible)
+            x.Enable(v)
+            y.Enable(v)
+            z.Enable(v)
+            csx.Enable(v)
+            csy.Enable(v)
+            csz.Enable(v)
         Else
-            x.Enable(isVisible)
-            y.Enable(isVisible)
-            z.Enable(isVisible)
-            csx.Enable(isVisible)
-            csy.Enable(isVisible)
-            csz.Enable(isVisible)
+            x.Enable(v)
+            y.Enable(v)
+            z.Enable(v)
+            csx.Enable(v)
+            csy.Enable(v)
+            csz.Enable(v)
 
         End If
 

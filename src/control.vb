@@ -3,10 +3,10 @@ Imports MTV3D65
 Module control
 
     ''' <summary>
-    ''' Moves by amount along one axis. setbase (or SetBoneBase for a bone) saves the current pose and
-    ''' t starts at zero, so amount itself is the offset.
+    ''' Moves by xdist along one axis. setbase (or SetBoneBase for a bone) saves the current pose and
+    ''' t starts at zero, so xdist itself is the offset.
     ''' </summary>
-    Public Sub controlmovement(ByVal action As String, ByVal amount As Single)
+    Public Sub controlmovement(ByVal action As String, ByVal xdist As Single)
         Dim t As TV_3DVECTOR
         If msphere.connectedparticle = 0 Then
             If msphere.conboneid <> 0 Then
@@ -19,13 +19,13 @@ Module control
 
             Select Case action
                 Case "x"
-                    t = TVcore.globals.Vector3(amount + t.x, t.y, t.z)
+                    t = TVcore.globals.Vector3(xdist + t.x, t.y, t.z)
 
                 Case "y"
-                    t = TVcore.globals.Vector3(t.x, amount + t.y, t.z)
+                    t = TVcore.globals.Vector3(t.x, xdist + t.y, t.z)
 
                 Case "z"
-                    t = TVcore.globals.Vector3(t.x, t.y, amount + t.z)
+                    t = TVcore.globals.Vector3(t.x, t.y, xdist + t.z)
 
             End Select
             stuff.PositionSelected(t)
@@ -37,13 +37,13 @@ Module control
 
                 Select Case action
                     Case "x"
-                        t = TVcore.globals.Vector3(amount + t.x, t.y, t.z)
+                        t = TVcore.globals.Vector3(xdist + t.x, t.y, t.z)
 
                     Case "y"
-                        t = TVcore.globals.Vector3(t.x, amount + t.y, t.z)
+                        t = TVcore.globals.Vector3(t.x, xdist + t.y, t.z)
 
                     Case "z"
-                        t = TVcore.globals.Vector3(t.x, t.y, amount + t.z)
+                        t = TVcore.globals.Vector3(t.x, t.y, xdist + t.z)
 
                 End Select
                 Effectparticles.PositionSelectedParticle(t)
@@ -55,18 +55,18 @@ Module control
     End Sub
 
     ''' <summary>
-    ''' Rotates by amount about one handle axis, snapped by Rotateify. A particle is only rotated
+    ''' Rotates by xdist about one handle axis, snapped by Rotateify. A particle is only rotated
     ''' when no bone is selected.
     ''' </summary>
-    Public Sub ControlRotation(ByVal action As String, ByVal amount As Single)
+    Public Sub ControlRotation(ByVal action As String, ByVal xdist As Single)
         Dim q As TV_3DQUATERNION
         Select Case action
             Case "csx"
-                q = Rotateify(TVcore.globals.Vector3(amount, 0, 0))
+                q = Rotateify(TVcore.globals.Vector3(xdist, 0, 0))
             Case "csy"
-                q = Rotateify(TVcore.globals.Vector3(0, amount, 0))
+                q = Rotateify(TVcore.globals.Vector3(0, xdist, 0))
             Case "csz"
-                q = Rotateify(TVcore.globals.Vector3(0, 0, amount))
+                q = Rotateify(TVcore.globals.Vector3(0, 0, xdist))
         End Select
 
         If msphere.connectedparticle = 0 Then
@@ -83,10 +83,10 @@ Module control
     End Sub
 
     ''' <summary>
-    ''' A bone gets an absolute scale of its current scale plus amount. An object goes through
+    ''' A bone gets an absolute scale of its current scale plus xdist. An object goes through
     ''' ScaleSelected instead.
     ''' </summary>
-    Public Sub ControlScale(ByVal action As String, ByVal amount As Single)
+    Public Sub ControlScale(ByVal action As String, ByVal xdist As Single)
         If Not islocked = True Then
             If msphere.connectedparticle = 0 Then
                 If msphere.connectid <> 0 And msphere.conboneid <> 0 Then
@@ -95,31 +95,31 @@ Module control
 
                     Select Case action
                         Case "x"
-                            t = TVcore.globals.Vector3(amount + cur.x, cur.y, cur.z)
+                            t = TVcore.globals.Vector3(xdist + cur.x, cur.y, cur.z)
                         Case "y"
-                            t = TVcore.globals.Vector3(cur.x, amount + cur.y, cur.z)
+                            t = TVcore.globals.Vector3(cur.x, xdist + cur.y, cur.z)
                         Case "z"
-                            t = TVcore.globals.Vector3(cur.x, cur.y, amount + cur.z)
+                            t = TVcore.globals.Vector3(cur.x, cur.y, xdist + cur.z)
                         Case "all"
-                            t = TVcore.globals.Vector3(amount + cur.x, amount + cur.y, amount + cur.z)
+                            t = TVcore.globals.Vector3(xdist + cur.x, xdist + cur.y, xdist + cur.z)
                     End Select
 
                     monsterstuff.Objects(msphere.connectid).bonescale(msphere.conboneid) = t
                 Else
                     If msphere.connectid <> 0 Then
-                        ' Makes the current scales the base, so each call adds one snapped amount.
-                        ' Example: amount 0.05 raises every bone's scale by 0.05.
+                        ' Makes the current scales the base, so each call adds one snapped xdist.
+                        ' Example: xdist 0.05 raises every bone's scale by 0.05.
                         monsterstuff.Objects(msphere.connectid).setbase()
                         Dim t As TV_3DVECTOR
                         Select Case action
                             Case "x"
-                                t = TVcore.globals.Vector3(amount, 0, 0)
+                                t = TVcore.globals.Vector3(xdist, 0, 0)
                             Case "y"
-                                t = TVcore.globals.Vector3(0, amount, 0)
+                                t = TVcore.globals.Vector3(0, xdist, 0)
                             Case "z"
-                                t = TVcore.globals.Vector3(0, 0, amount)
+                                t = TVcore.globals.Vector3(0, 0, xdist)
                             Case "all"
-                                t = TVcore.globals.Vector3(amount, amount, amount)
+                                t = TVcore.globals.Vector3(xdist, xdist, xdist)
                         End Select
                         stuff.ScaleSelected(t)
                     End If

@@ -16,38 +16,38 @@ Module Loader
         Try
             'Go do the texture comp
 
-            Dim inStartData As Boolean
-            Dim inSoundData As Boolean
+            Dim startd As Boolean
+            Dim spart As Boolean
             LoadedPic = TextureFactory.LoadTexture(file)
             FileName = file
             Dim startdata As String = ""
-            Dim soundText As String = ""
+            Dim Sfile As String = ""
             If System.IO.File.Exists(FileName) = True Then
                 Dim windows1252 As Encoding = Encoding.GetEncoding("windows-1252")
                 Dim fs As New FileStream(FileName, FileMode.Open)
                 Dim sr As New StreamReader(fs, windows1252)
                 While sr.Peek() >= 0
-                    Dim line As String = sr.ReadLine
-                    If inStartData = False Then
+                    Dim lines As String = sr.ReadLine
+                    If startd = False Then
                         ' The same file was just loaded as a texture. Its design text starts after
                         ' a line beginning with StartData, and that marker line itself is not
                         ' kept.
-                        If line.StartsWith("StartData") Then
-                            inStartData = True
-                            inSoundData = False
+                        If lines.StartsWith("StartData") Then
+                            startd = True
+                            spart = False
                         End If
                     Else
-                        startdata &= line & vbNewLine
+                        startdata &= lines & vbNewLine
                     End If
                     ' startdata keeps collecting after SoundData, so the sound lines also land in
                     ' the last "~" field. Reaching StartData stops sound collection until another
                     ' SoundData line appears.
-                    If inSoundData = False Then
-                        If line.StartsWith("SoundData") Then
-                            inSoundData = True
+                    If spart = False Then
+                        If lines.StartsWith("SoundData") Then
+                            spart = True
                         End If
                     Else
-                        soundText &= line & vbNewLine
+                        Sfile &= lines & vbNewLine
                     End If
                 End While
 
@@ -77,7 +77,7 @@ Module Loader
                     storeAnimations(filedata(4))
 
 
-                    LoadSound(soundText)
+                    LoadSound(Sfile)
 
                     ' So set the moster scale
                     If filedata.Length > 6 Then
@@ -135,30 +135,30 @@ Module Loader
         End Try
     End Sub
     Public Sub Import(ByVal file As String)
-        Dim inStartData As Boolean
-        Dim inSoundData As Boolean
+        Dim startd As Boolean
+        Dim spart As Boolean
         Dim startdata As String = ""
-        Dim soundText As String = ""
+        Dim Sfile As String = ""
         If System.IO.File.Exists(file) = True Then
             Dim windows1252 As Encoding = Encoding.GetEncoding("windows-1252")
             Dim fs As New FileStream(file, FileMode.Open)
             Dim sr As New StreamReader(fs, windows1252)
             While sr.Peek() >= 0
-                Dim line As String = sr.ReadLine
-                If inStartData = False Then
-                    If line.StartsWith("StartData") Then
-                        inStartData = True
-                        inSoundData = False
+                Dim lines As String = sr.ReadLine
+                If startd = False Then
+                    If lines.StartsWith("StartData") Then
+                        startd = True
+                        spart = False
                     End If
                 Else
-                    startdata &= line & vbNewLine
+                    startdata &= lines & vbNewLine
                 End If
-                If inSoundData = False Then
-                    If line.StartsWith("SoundData") Then
-                        inSoundData = True
+                If spart = False Then
+                    If lines.StartsWith("SoundData") Then
+                        spart = True
                     End If
                 Else
-                    soundText &= line & vbNewLine
+                    Sfile &= lines & vbNewLine
                 End If
             End While
 
@@ -178,16 +178,16 @@ Module Loader
         SyncLock monsterstuff.Objects
 
 
-            Dim reader As StringReader = New StringReader(filestr)
+            Dim dofile As StringReader = New StringReader(filestr)
 
 
             Dim filetype As String
 
             'What Type of file? Or skip it...
-            reader.ReadLine()
+            dofile.ReadLine()
             ' The first line was skipped; this one is the part count, and Val turns a bad count
             ' into 0 parts.
-            Dim objectcount As Integer = Fix(Val(reader.ReadLine))
+            Dim objectcount As Integer = Fix(Val(dofile.ReadLine))
             Dim objectc As Integer
             Dim partKey, parentKey As Integer
             Dim tmp As String
@@ -199,17 +199,17 @@ Module Loader
             For objectc = 1 To objectcount
                 'Get the stuff and parent #
                 'Import it, set it and connect it.
-                partKey = Fix(Val(reader.ReadLine()))
-                parentKey = Fix(Val(reader.ReadLine))
+                partKey = Fix(Val(dofile.ReadLine()))
+                parentKey = Fix(Val(dofile.ReadLine))
                 Dim astuff As New things(partKey)
-                tmp = reader.ReadLine
+                tmp = dofile.ReadLine
                 astuff.ActorCreate(AppPath & "\TVA\" & tmp)
                 astuff.filename = tmp
                 'get the materials
-                Dim fields() As String
-                Dim line, teamstr, ddsstring As String
-                teamstr = reader.ReadLine
-                ddsstring = reader.ReadLine
+                Dim mats() As String
+                Dim make, teamstr, ddsstring As String
+                teamstr = dofile.ReadLine
+                ddsstring = dofile.ReadLine
                 Dim alight As Integer
                 seltexture = TextureFactory.LoadTexture(AppPath & "\DDS\" & ddsstring, ddsstring)
                 ' A texture that did not register under its name falls back to blanktexture.
@@ -232,22 +232,22 @@ Module Loader
                             astuff.isskin = False
                     End Select
                 End If
-                fields = slice(0).Split(":"c)
+                mats = slice(0).Split(":"c)
                 ' Colours go through CSng, which follows the current culture, while positions use
                 ' Val, which always reads "." as the decimal point.
-                MFact.SetDiffuse(alight, CSng(fields(0)), (fields(1)), (fields(2)), (fields(3)))
+                MFact.SetDiffuse(alight, CSng(mats(0)), (mats(1)), (mats(2)), (mats(3)))
                 MFact.SetSpecular(alight, 0, 0, 0)
-                fields = slice(1).Split(":"c)
-                MFact.SetEmissive(alight, CSng(fields(0)), CSng(fields(1)), CSng(fields(2)), CSng(fields(3)))
+                mats = slice(1).Split(":"c)
+                MFact.SetEmissive(alight, CSng(mats(0)), CSng(mats(1)), CSng(mats(2)), CSng(mats(3)))
                 astuff.myMaterial = alight
                 'get position
-                line = reader.ReadLine
-                fields = line.Split(":"c)
-                pos = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
+                make = dofile.ReadLine
+                mats = make.Split(":"c)
+                pos = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
                 astuff.Position = pos
 
                 'get quaternion
-                tmp = reader.ReadLine
+                tmp = dofile.ReadLine
                 Dim quatFields() As String = tmp.Split(":"c)
                 quat = New TV_3DQUATERNION(Val(quatFields(0)), Val(quatFields(1)), Val(quatFields(2)), Val(quatFields(3)))
                 ' Saved components are rounded text, so normalizing restores unit length before
@@ -256,35 +256,35 @@ Module Loader
                 astuff.Quaternion = quat
 
                 'get scale
-                line = reader.ReadLine
-                fields = line.Split(":"c)
-                sca = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
+                make = dofile.ReadLine
+                mats = make.Split(":"c)
+                sca = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
                 astuff.A.SetScale(sca.x, sca.y, sca.z)
-                Dim bonecount As Integer = Val(reader.ReadLine)
+                Dim bonecount As Integer = Val(dofile.ReadLine)
                 Dim boneindex As Integer
                 Dim name As String
                 If bonecount >= 1 Then
                     For boneindex = 1 To bonecount
-                        name = reader.ReadLine
+                        name = dofile.ReadLine
                         ' Bones are matched by name on the loaded actor, so ids follow the actor
                         ' file rather than the order in the save.
                         Dim bid As Integer = astuff.A.GetBoneID(name)
-                        line = reader.ReadLine
-                        fields = line.Split(":"c)
-                        pos = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
+                        make = dofile.ReadLine
+                        mats = make.Split(":"c)
+                        pos = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
                         astuff(bid) = pos
 
                         'get quaternion
-                        tmp = reader.ReadLine
+                        tmp = dofile.ReadLine
                         quatFields = tmp.Split(":"c)
                         quat = New TV_3DQUATERNION(Val(quatFields(0)), Val(quatFields(1)), Val(quatFields(2)), Val(quatFields(3)))
                         tvMath.TVQuaternionNormalize(quat, quat)
                         astuff.bonequat(bid) = quat
 
                         'get scale
-                        line = reader.ReadLine
-                        fields = line.Split(":"c)
-                        sca = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
+                        make = dofile.ReadLine
+                        mats = make.Split(":"c)
+                        sca = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
                         astuff.bonescale(bid) = sca
                     Next
                 End If
@@ -298,7 +298,7 @@ Module Loader
             Next 'stuff
             ' Assigning the line to an Integer throws on a blank or non-numeric line, unlike the
             ' Val reads around it.
-            objectc = reader.ReadLine
+            objectc = dofile.ReadLine
             'Now the emitter part
             'Since readname is just teh part id, read it too.
             Dim parent As Integer
@@ -307,31 +307,31 @@ Module Loader
             ' The upper bound is evaluated once before the first pass, so using objectc as both
             ' counter and limit still runs once per emitter.
             For objectc = 1 To objectc
-                Dim fields() As String
-                Dim line As String
-                parent = Val(reader.ReadLine)
-                emit = New Emit(reader.ReadLine)
+                Dim mats() As String
+                Dim make As String
+                parent = Val(dofile.ReadLine)
+                emit = New Emit(dofile.ReadLine)
 
 
                 'get position
-                line = reader.ReadLine
-                fields = line.Split(":"c)
-                pos = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
+                make = dofile.ReadLine
+                mats = make.Split(":"c)
+                pos = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
                 emit.Position = pos
 
                 'get quaternion
-                tmp = reader.ReadLine
+                tmp = dofile.ReadLine
                 Dim quatFields() As String = tmp.Split(":"c)
                 quat = New TV_3DQUATERNION(Val(quatFields(0)), Val(quatFields(1)), Val(quatFields(2)), Val(quatFields(3)))
                 tvMath.TVQuaternionNormalize(quat, quat)
                 emit.Quaternion = quat
 
                 'get scale
-                line = reader.ReadLine
+                make = dofile.ReadLine
                 ' This line must still be read so the next emitter record starts at its parent
                 ' line.
-                fields = line.Split(":"c)
-                sca = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
+                mats = make.Split(":"c)
+                sca = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
 
 
                 'So what is the place where the object is to arrive
@@ -363,7 +363,7 @@ Module Loader
                 Base()
             Next
 
-            reader.Close()
+            dofile.Close()
         End SyncLock
         dohistory = False
 
@@ -378,14 +378,14 @@ Module Loader
         SyncLock monsterstuff.Objects
 
 
-            Dim reader As StringReader = New StringReader(filestr)
+            Dim dofile As StringReader = New StringReader(filestr)
 
 
             Dim filetype As String
 
             'What Type of file? Or skip it...
-            reader.ReadLine()
-            Dim objectcount As Integer = Fix(Val(reader.ReadLine))
+            dofile.ReadLine()
+            Dim objectcount As Integer = Fix(Val(dofile.ReadLine))
             Dim objectc As Integer
             Dim partKey, parentKey As Integer
             Dim tmp As String
@@ -398,8 +398,8 @@ Module Loader
                 ' VB's + with a string and a number adds numerically, so an id line "3" with
                 ' keyOffset 12 gives key 15. A non-numeric id line throws here instead of reading
                 ' as 0.
-                partKey = Fix(Val(reader.ReadLine() + keyOffset))
-                parentKey = Fix(Val(reader.ReadLine))
+                partKey = Fix(Val(dofile.ReadLine() + keyOffset))
+                parentKey = Fix(Val(dofile.ReadLine))
                 ' Parent 0 marks a root part and must stay 0. Other parents get the same offset as
                 ' the keys, so file parent 1 becomes 13 when keyOffset is 12.
                 If parentKey <> 0 Then
@@ -407,14 +407,14 @@ Module Loader
                 End If
 
                 Dim astuff As New things(partKey)
-                tmp = reader.ReadLine
+                tmp = dofile.ReadLine
                 astuff.ActorCreate(AppPath & "\TVA\" & tmp)
                 astuff.filename = tmp
                 'get the materials
-                Dim fields() As String
-                Dim line, teamstr, ddsstring As String
-                teamstr = reader.ReadLine
-                ddsstring = reader.ReadLine
+                Dim mats() As String
+                Dim make, teamstr, ddsstring As String
+                teamstr = dofile.ReadLine
+                ddsstring = dofile.ReadLine
                 Dim alight As Integer
                 seltexture = TextureFactory.LoadTexture(AppPath & "\DDS\" & ddsstring, ddsstring, -1, -1)
                 If TextureFactory.TextureExists(ddsstring) Then
@@ -436,50 +436,50 @@ Module Loader
                             astuff.isskin = False
                     End Select
                 End If
-                fields = slice(0).Split(":"c)
-                MFact.SetDiffuse(alight, CSng(fields(0)), (fields(1)), (fields(2)), (fields(3)))
-                fields = slice(1).Split(":"c)
-                MFact.SetEmissive(alight, CSng(fields(0)), CSng(fields(1)), CSng(fields(2)), CSng(fields(3)))
+                mats = slice(0).Split(":"c)
+                MFact.SetDiffuse(alight, CSng(mats(0)), (mats(1)), (mats(2)), (mats(3)))
+                mats = slice(1).Split(":"c)
+                MFact.SetEmissive(alight, CSng(mats(0)), CSng(mats(1)), CSng(mats(2)), CSng(mats(3)))
                 astuff.myMaterial = alight
                 'get position
-                line = reader.ReadLine
-                fields = line.Split(":"c)
-                pos = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
+                make = dofile.ReadLine
+                mats = make.Split(":"c)
+                pos = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
                 astuff.Position = pos
 
                 'get quaternion
-                tmp = reader.ReadLine
+                tmp = dofile.ReadLine
                 Dim quatFields() As String = tmp.Split(":"c)
                 quat = New TV_3DQUATERNION(Val(quatFields(0)), Val(quatFields(1)), Val(quatFields(2)), Val(quatFields(3)))
                 astuff.Quaternion = quat
 
                 'get scale
-                line = reader.ReadLine
-                fields = line.Split(":"c)
-                sca = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
+                make = dofile.ReadLine
+                mats = make.Split(":"c)
+                sca = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
                 astuff.A.SetScale(sca.x, sca.y, sca.z)
-                Dim bonecount As Integer = Val(reader.ReadLine)
+                Dim bonecount As Integer = Val(dofile.ReadLine)
                 Dim boneindex As Integer
                 Dim name As String
                 If bonecount >= 1 Then
                     For boneindex = 1 To bonecount
-                        name = reader.ReadLine
+                        name = dofile.ReadLine
                         Dim bid As Integer = astuff.A.GetBoneID(name)
-                        line = reader.ReadLine
-                        fields = line.Split(":"c)
-                        pos = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
+                        make = dofile.ReadLine
+                        mats = make.Split(":"c)
+                        pos = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
                         astuff(bid) = pos
 
                         'get quaternion
-                        tmp = reader.ReadLine
+                        tmp = dofile.ReadLine
                         quatFields = tmp.Split(":"c)
                         quat = New TV_3DQUATERNION(Val(quatFields(0)), Val(quatFields(1)), Val(quatFields(2)), Val(quatFields(3)))
                         astuff.bonequat(bid) = quat
 
                         'get scale
-                        line = reader.ReadLine
-                        fields = line.Split(":"c)
-                        sca = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
+                        make = dofile.ReadLine
+                        mats = make.Split(":"c)
+                        sca = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
                         astuff.bonescale(bid) = sca
                     Next
                 End If
@@ -489,36 +489,36 @@ Module Loader
                 astuff.Parent = parentKey
                 Base()
             Next 'stuff
-            objectc = reader.ReadLine
+            objectc = dofile.ReadLine
             'Now the emitter part
             'Since readname is just teh part id, read it too.
             Dim parent As Integer
             Dim partid As Integer
             Dim emit As Emit
             For objectc = 1 To objectc
-                Dim fields() As String
-                Dim line As String
-                parent = Val(reader.ReadLine)
+                Dim mats() As String
+                Dim make As String
+                parent = Val(dofile.ReadLine)
                 If parent <> 0 Then parent = parent + keyOffset
-                emit = New Emit(reader.ReadLine)
+                emit = New Emit(dofile.ReadLine)
 
 
                 'get position
-                line = reader.ReadLine
-                fields = line.Split(":"c)
-                pos = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
+                make = dofile.ReadLine
+                mats = make.Split(":"c)
+                pos = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
                 emit.Position = pos
 
                 'get quaternion
-                tmp = reader.ReadLine
+                tmp = dofile.ReadLine
                 Dim quatFields() As String = tmp.Split(":"c)
                 quat = New TV_3DQUATERNION(Val(quatFields(0)), Val(quatFields(1)), Val(quatFields(2)), Val(quatFields(3)))
                 emit.Quaternion = quat
 
                 'get scale
-                line = reader.ReadLine
-                fields = line.Split(":"c)
-                sca = New TV_3DVECTOR(Val(fields(0)), Val(fields(1)), Val(fields(2)))
+                make = dofile.ReadLine
+                mats = make.Split(":"c)
+                sca = New TV_3DVECTOR(Val(mats(0)), Val(mats(1)), Val(mats(2)))
 
 
                 'So what is the place where the object is to arrive
@@ -546,7 +546,7 @@ Module Loader
                 particle.Value.emesh.Update()
             Next
 
-            reader.Close()
+            dofile.Close()
         End SyncLock
         dohistory = True
         MakeChange()
@@ -598,7 +598,7 @@ Module Loader
 
     End Sub
     Public Sub LoadSound(ByVal Soundstr As String)
-        ' soundText is empty when the file had no SoundData line. Empty text does not start with
+        ' Sfile is empty when the file had no SoundData line. Empty text does not start with
         ' "none", so it still goes to stringtosound.
         If Soundstr.StartsWith("none") = False Then 'It has at least a name
             Sound.stringtosound(Soundstr)

@@ -89,15 +89,15 @@ Module savenload
         Dim boneName As String
         Dim texInfo As MTV3D65.TV_TEXTURE
 
-        For Each part As KeyValuePair(Of Integer, things) In monsterstuff.Objects
+        For Each temp As KeyValuePair(Of Integer, things) In monsterstuff.Objects
 
             Dim alph As Single
-            alph = TVcore.MFact.GetOpacity(part.Value.A.GetMaterial(0))
+            alph = TVcore.MFact.GetOpacity(temp.Value.A.GetMaterial(0))
 
             Dim isParticleTexture As Boolean
             isParticleTexture = False
 
-            texInfo = TVcore.TextureFactory.GetTextureInfo(part.Value.Texture)
+            texInfo = TVcore.TextureFactory.GetTextureInfo(temp.Value.Texture)
             textureName = texInfo.Name
 
             If textureName.Contains("particles\") Then
@@ -106,22 +106,22 @@ Module savenload
             ' Opacity must be exactly 1.0 and the texture path must not contain "particles\".
             ' Every other part is held back and written after all of these.
             If alph = 1.0 And isParticleTexture = False Then
-                saveText = saveText + part.Value.index.ToString + vbCrLf
-                saveText = saveText + part.Value.Parent.ToString + vbCrLf
+                saveText = saveText + temp.Value.index.ToString + vbCrLf
+                saveText = saveText + temp.Value.Parent.ToString + vbCrLf
 
-                saveText = saveText + part.Value.filename + vbCrLf
+                saveText = saveText + temp.Value.filename + vbCrLf
 
-                saveText = saveText + part.Value.savemat(monsterfile) + vbCrLf
+                saveText = saveText + temp.Value.savemat(monsterfile) + vbCrLf
 
-                texInfo = TVcore.TextureFactory.GetTextureInfo(part.Value.Texture)
+                texInfo = TVcore.TextureFactory.GetTextureInfo(temp.Value.Texture)
 
                 saveText = saveText + texInfo.Name + vbCrLf
 
-                pos = Animation.ptrim(part.Value.Position)
-                quat = Animation.qtrim(part.Value.Quaternion)
+                pos = Animation.ptrim(temp.Value.Position)
+                quat = Animation.qtrim(temp.Value.Quaternion)
                 TVcore.tvMath.TVQuaternionNormalize(quat, quat)
 
-                sca = Animation.ptrim(part.Value.A.GetScale) ' get object scale
+                sca = Animation.ptrim(temp.Value.A.GetScale) ' get object scale
 
                 ' Str always uses "." as the decimal point and puts a leading space before
                 ' non-negative numbers, for example Str(1.5) gives " 1.5" and Str(-2) gives "-2".
@@ -131,12 +131,12 @@ Module savenload
 
                 ' Bone 0 is skipped. With 4 bones this visits 1 to 3, and with 0 or 1 bones
                 ' neither loop runs.
-                bonecount = part.Value.A.GetBoneCount - 1 ' must be better way?
+                bonecount = temp.Value.A.GetBoneCount - 1 ' must be better way?
                 namedBoneCount = 0
                 ' The bone count line comes before the bone entries, so this loop and the next
                 ' must use the same "Bone" prefix test.
                 For boneIndex As Integer = 1 To bonecount
-                    boneName = part.Value.A.GetBoneName(boneIndex)
+                    boneName = temp.Value.A.GetBoneName(boneIndex)
                     If boneName.StartsWith("Bone") Then namedBoneCount = namedBoneCount + 1
 
                 Next
@@ -144,15 +144,15 @@ Module savenload
 
                 For boneIndex As Integer = 1 To bonecount
 
-                    boneName = part.Value.A.GetBoneName(boneIndex)
+                    boneName = temp.Value.A.GetBoneName(boneIndex)
                     If boneName.StartsWith("Bone") Then
                         saveText = saveText + boneName + vbCrLf
 
-                        pos = Animation.ptrim(part.Value.boneposition(boneIndex))
-                        quat = Animation.qtrim(part.Value.bonequat(boneIndex))
+                        pos = Animation.ptrim(temp.Value.boneposition(boneIndex))
+                        quat = Animation.qtrim(temp.Value.bonequat(boneIndex))
                         TVcore.tvMath.TVQuaternionNormalize(quat, quat)
 
-                        sca = Animation.ptrim(part.Value.bonescale(boneIndex)) ' get object scale
+                        sca = Animation.ptrim(temp.Value.bonescale(boneIndex)) ' get object scale
 
                         saveText = saveText + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
                         saveText = saveText + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
@@ -163,38 +163,38 @@ Module savenload
 
             Else
 
-                laterParts.Add(part.Value)
+                laterParts.Add(temp.Value)
 
             End If
         Next
 
         ' Second pass, using the same record layout as the opaque parts.
-        For Each part As things In laterParts
+        For Each temp As things In laterParts
 
-            saveText = saveText + part.index.ToString + vbCrLf
-            saveText = saveText + part.Parent.ToString + vbCrLf
+            saveText = saveText + temp.index.ToString + vbCrLf
+            saveText = saveText + temp.Parent.ToString + vbCrLf
 
-            saveText = saveText + part.filename + vbCrLf
-            saveText = saveText + part.savemat(monsterfile) + vbCrLf
+            saveText = saveText + temp.filename + vbCrLf
+            saveText = saveText + temp.savemat(monsterfile) + vbCrLf
 
-            texInfo = TVcore.TextureFactory.GetTextureInfo(part.Texture)
+            texInfo = TVcore.TextureFactory.GetTextureInfo(temp.Texture)
             textureName = texInfo.Name
             saveText = saveText + textureName + vbCrLf
 
-            pos = Animation.ptrim(part.Position)
-            quat = Animation.qtrim(part.Quaternion)
+            pos = Animation.ptrim(temp.Position)
+            quat = Animation.qtrim(temp.Quaternion)
             TVcore.tvMath.TVQuaternionNormalize(quat, quat)
 
-            sca = Animation.ptrim(part.A.GetScale) ' get object scale
+            sca = Animation.ptrim(temp.A.GetScale) ' get object scale
 
             saveText = saveText + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
             saveText = saveText + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
             saveText = saveText + Str(sca.x) + ":" + Str(sca.y) + ":" + Str(sca.z) + vbCrLf
 
-            bonecount = part.A.GetBoneCount - 1 ' must be better way?
+            bonecount = temp.A.GetBoneCount - 1 ' must be better way?
             namedBoneCount = 0
             For boneIndex As Integer = 1 To bonecount
-                boneName = part.A.GetBoneName(boneIndex)
+                boneName = temp.A.GetBoneName(boneIndex)
                 If boneName.StartsWith("Bone") Then namedBoneCount = namedBoneCount + 1
 
             Next
@@ -202,15 +202,15 @@ Module savenload
 
             For boneIndex As Integer = 1 To bonecount
 
-                boneName = part.A.GetBoneName(boneIndex)
+                boneName = temp.A.GetBoneName(boneIndex)
                 If boneName.StartsWith("Bone") Then
                     saveText = saveText + boneName + vbCrLf
 
-                    pos = Animation.ptrim(part.boneposition(boneIndex))
-                    quat = Animation.qtrim(part.bonequat(boneIndex))
+                    pos = Animation.ptrim(temp.boneposition(boneIndex))
+                    quat = Animation.qtrim(temp.bonequat(boneIndex))
                     TVcore.tvMath.TVQuaternionNormalize(quat, quat)
 
-                    sca = Animation.ptrim(part.bonescale(boneIndex)) ' get object scale
+                    sca = Animation.ptrim(temp.bonescale(boneIndex)) ' get object scale
 
                     saveText = saveText + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
                     saveText = saveText + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
@@ -389,15 +389,15 @@ Module savenload
         Dim textureName As String
         Dim texInfo As MTV3D65.TV_TEXTURE
 
-        For Each part As KeyValuePair(Of Integer, things) In monsterstuff.Objects
+        For Each temp As KeyValuePair(Of Integer, things) In monsterstuff.Objects
 
             Dim alph As Single
-            alph = TVcore.MFact.GetOpacity(part.Value.A.GetMaterial(0))
+            alph = TVcore.MFact.GetOpacity(temp.Value.A.GetMaterial(0))
 
             Dim isParticleTexture As Boolean
             isParticleTexture = False
 
-            texInfo = TVcore.TextureFactory.GetTextureInfo(part.Value.Texture)
+            texInfo = TVcore.TextureFactory.GetTextureInfo(temp.Value.Texture)
             textureName = texInfo.Name
 
             If textureName.Contains("particles\") Then
@@ -405,22 +405,22 @@ Module savenload
             End If
             If alph = 1.0 And isParticleTexture = False Then
 
-                saveText = saveText + part.Value.filename + vbCrLf
-                saveText = saveText + part.Value.savemat(False) + vbCrLf
+                saveText = saveText + temp.Value.filename + vbCrLf
+                saveText = saveText + temp.Value.savemat(False) + vbCrLf
 
-                texInfo = TVcore.TextureFactory.GetTextureInfo(part.Value.Texture)
+                texInfo = TVcore.TextureFactory.GetTextureInfo(temp.Value.Texture)
                 textureName = texInfo.Name
 
                 saveText = saveText + textureName + vbCrLf
 
-                pos = Animation.ptrim(part.Value.Position)
-                quat = Animation.qtrim(part.Value.Quaternion)
+                pos = Animation.ptrim(temp.Value.Position)
+                quat = Animation.qtrim(temp.Value.Quaternion)
                 TVcore.tvMath.TVQuaternionNormalize(quat, quat)
 
                 ' The scale written is the bone scale of "Bone02", not the actor scale.
-                boneid = part.Value.A.GetBoneID("Bone02")
+                boneid = temp.Value.A.GetBoneID("Bone02")
 
-                sca = Animation.ptrim(part.Value.bonescale(boneid)) ' get object scale
+                sca = Animation.ptrim(temp.Value.bonescale(boneid)) ' get object scale
 
                 saveText = saveText + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
                 saveText = saveText + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf
@@ -428,28 +428,28 @@ Module savenload
 
             Else
 
-                laterParts.Add(part.Value)
+                laterParts.Add(temp.Value)
 
             End If
         Next
 
 
-        For Each part As things In laterParts
+        For Each temp As things In laterParts
 
-            saveText = saveText + part.filename + vbCrLf
-            saveText = saveText + part.savemat(False) + vbCrLf
+            saveText = saveText + temp.filename + vbCrLf
+            saveText = saveText + temp.savemat(False) + vbCrLf
 
-            texInfo = TVcore.TextureFactory.GetTextureInfo(part.Texture)
+            texInfo = TVcore.TextureFactory.GetTextureInfo(temp.Texture)
             textureName = texInfo.Name
             saveText = saveText + textureName + vbCrLf
 
-            pos = Animation.ptrim(part.Position)
-            quat = Animation.qtrim(part.Quaternion)
+            pos = Animation.ptrim(temp.Position)
+            quat = Animation.qtrim(temp.Quaternion)
             TVcore.tvMath.TVQuaternionNormalize(quat, quat)
 
-            boneid = part.A.GetBoneID("Bone02")
+            boneid = temp.A.GetBoneID("Bone02")
 
-            sca = Animation.ptrim(part.bonescale(boneid)) ' get object scale
+            sca = Animation.ptrim(temp.bonescale(boneid)) ' get object scale
 
             saveText = saveText + Str(pos.x) + ":" + Str(pos.y) + ":" + Str(pos.z) + vbCrLf
             saveText = saveText + Str(quat.x) + ":" + Str(quat.y) + ":" + Str(quat.z) + ":" + Str(quat.w) + vbCrLf

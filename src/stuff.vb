@@ -50,13 +50,13 @@ Public Module stuff
         ''sliding
         If downed AndAlso Not objid = 0 And Not action = "" Then
             Dim slidescrx, slidescry, move2screenx As Single
-            Dim scaleStep As TV_3DVECTOR
+            Dim slidein As TV_3DVECTOR
             ' Zoom-scaled drag distance. Example: 100 px right at zzoom 100 gives 100 * 1 / 50 = 2
             ' units.
-            slidescrx = ((Input.cursorx - stx) * (Input.zzoom / 100)) / 50
-            slidescry = ((Input.cursory - sty) * (Input.zzoom / 100)) / 50
+            slidescrx = ((Input.tmpMouseX - stx) * (Input.zzoom / 100)) / 50
+            slidescry = ((Input.tmpMouseY - sty) * (Input.zzoom / 100)) / 50
             ' Rotation uses the raw pixel distance, not scaled by zoom.
-            move2screenx = Input.cursorx - stx
+            move2screenx = Input.tmpMouseX - stx
             If boneid = 0 Then
                 ' Drags are measured from the mouse-down point, so the object goes back to its
                 ' base first. Without this the offset would pile up every frame.
@@ -69,25 +69,25 @@ Public Module stuff
                 slidescrx /= 50
                 Select Case action
                     Case "z"
-                        scaleStep = TVcore.globals.Vector3(0, 0, slidescrx)
-                        ScaleSelected(scaleStep)
+                        slidein = TVcore.globals.Vector3(0, 0, slidescrx)
+                        ScaleSelected(slidein)
                     Case "y"
-                        scaleStep = TVcore.globals.Vector3(0, slidescrx, 0)
-                        ScaleSelected(scaleStep)
+                        slidein = TVcore.globals.Vector3(0, slidescrx, 0)
+                        ScaleSelected(slidein)
                     Case "x"
-                        scaleStep = TVcore.globals.Vector3(slidescrx, 0, 0)
-                        ScaleSelected(scaleStep)
+                        slidein = TVcore.globals.Vector3(slidescrx, 0, 0)
+                        ScaleSelected(slidein)
                     Case "csx"
-                        scaleStep = TVcore.globals.Vector3(slidescrx, slidescrx, slidescrx)
-                        ScaleSelected(scaleStep)
+                        slidein = TVcore.globals.Vector3(slidescrx, slidescrx, slidescrx)
+                        ScaleSelected(slidein)
                     Case "csy"
-                        scaleStep = TVcore.globals.Vector3(slidescrx, slidescrx, slidescrx)
-                        ScaleSelected(scaleStep)
+                        slidein = TVcore.globals.Vector3(slidescrx, slidescrx, slidescrx)
+                        ScaleSelected(slidein)
                     Case "csz"
-                        scaleStep = TVcore.globals.Vector3(slidescrx, slidescrx, slidescrx)
-                        ScaleSelected(scaleStep)
+                        slidein = TVcore.globals.Vector3(slidescrx, slidescrx, slidescrx)
+                        ScaleSelected(slidein)
                 End Select
-                ScaleSelected(scaleStep)
+                ScaleSelected(slidein)
             Else
 
                 Select Case action
@@ -115,8 +115,8 @@ Public Module stuff
 
 
                         ' Drag start point. All later offsets are measured from here.
-                        stx = Input.cursorx
-                        sty = Input.cursory
+                        stx = Input.tmpMouseX
+                        sty = Input.tmpMouseY
 
                         Dim tname As String = TVcore.CollisionResult.GetCollisionMesh().GetMeshName()
                         ' Meshes named with a leading "b" never start a drag. The mesh name

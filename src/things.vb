@@ -139,17 +139,17 @@ Public Class things
     ''' Clones another part. It shares that part's file path, duplicates its actor, and gets its own
     ''' copy of its material.
     ''' </summary>
-    Sub Dupe(ByVal original As things)
-        fullpath = original.fullpath
+    Sub Dupe(ByVal dupe As things)
+        fullpath = dupe.fullpath
         MyCog = New Cog
         node = TVcore.Scene.CreateNode(index)
         name = index.ToString
-        actor = original.A.Duplicate(name)
-        Texture = original.Texture
-        Quaternion = original.Quaternion
-        Position = original.Position
-        myMaterial = original.myMaterial
-        ' This resets the rotation copied from original, so the clone starts unrotated.
+        actor = dupe.A.Duplicate(name)
+        Texture = dupe.Texture
+        Quaternion = dupe.Quaternion
+        Position = dupe.Position
+        myMaterial = dupe.myMaterial
+        ' This resets the rotation copied from dupe, so the clone starts unrotated.
         TVcore.tvMath.TVQuaternionRotationYawPitchRoll(Quaternion, 0, 0, 0)
         Dim bcount As Integer = actor.GetBoneCount() - 1
         If bcount >= 2 Then
@@ -157,9 +157,9 @@ Public Class things
                 Dim b As String = actor.GetBoneName(boneid)
                 If b.StartsWith("Bone") = True Then
                     ' Copied values go through the bonescale setter, so scales are clamped again.
-                    boneq(boneid) = original.boneq(boneid)
-                    bonescale(boneid) = original.bonescale(boneid)
-                    bonetra(boneid) = original.bonetra(boneid)
+                    boneq(boneid) = dupe.boneq(boneid)
+                    bonescale(boneid) = dupe.bonescale(boneid)
+                    bonetra(boneid) = dupe.bonetra(boneid)
                     boneadd(boneid)
                 End If
             Next boneid

@@ -10,7 +10,7 @@ Public Class AnimationTests
     Private Shared Sub ClickView(ByVal x As Single, ByVal y As Single, Optional ByVal dx As Integer = 0)
         MakerApp.PointAt(x, y)
         Input.button1 = True : AnimationInput()
-        Input.cursorx += dx : AnimationInput()
+        Input.tmpMouseX += dx : AnimationInput()
         Input.button1 = False : Input.globalclickup = True : AnimationInput() : Input.globalclickup = False
     End Sub
 

@@ -42,15 +42,15 @@ Public Class MakerApp
         setlock(False)
         TVcore.onscreen = True
         Input.button1 = False
-        Input.camerayaw = 45 : Input.camerapitch = 45 : TVcore.autocamzoomplus = 0 : TVcore.FocusHeight = 0
+        Input.rotate = 45 : Input.rotate2 = 45 : TVcore.autocamzoomplus = 0 : TVcore.FocusHeight = 0
         TVcore.camerafocusnode.SetPosition(0, 0, 0)
         MoveTheCamera()
     End Sub
 
     ''' <summary>Points at pixel (x, y) of the view, as a fraction of its size.</summary>
     Public Shared Sub PointAt(ByVal x As Single, ByVal y As Single)
-        Input.cursorx = CInt(Form.Display.ClientSize.Width * x)
-        Input.cursory = CInt(Form.Display.ClientSize.Height * y)
+        Input.tmpMouseX = CInt(Form.Display.ClientSize.Width * x)
+        Input.tmpMouseY = CInt(Form.Display.ClientSize.Height * y)
     End Sub
 
     ''' <summary>Points at the first pixel of the view where a click picks the mesh or actor of
@@ -58,7 +58,7 @@ Public Class MakerApp
     Public Shared Function Aim(ByVal name As String) As Boolean
         For y As Integer = 0 To Form.Display.ClientSize.Height Step 3
             For x As Integer = 0 To Form.Display.ClientSize.Width Step 3
-                Input.cursorx = x : Input.cursory = y
+                Input.tmpMouseX = x : Input.tmpMouseY = y
                 If Collide() Then
                     Dim r As TVCollisionResult = TVcore.CollisionResult
                     If r.GetCollisionObjectType = CONST_TV_OBJECT_TYPE.TV_OBJECT_MESH AndAlso r.GetCollisionMesh.GetMeshName = name Then Return True

@@ -62,7 +62,7 @@ Public Class PickTests
     Private Shared Sub Drag(ByVal dx As Integer)
         Input.button1 = True
         ClickonMonsterSphereCheck()
-        Input.cursorx += dx
+        Input.tmpMouseX += dx
         ClickonMonsterSphereCheck()
         Input.button1 = False
         Click()
@@ -112,7 +112,7 @@ Public Class PickTests
         Try
             MakerApp.Run(Sub()
                              Dim body As things = Objects(selectedobject)
-                             Dim aim As Integer = Input.cursorx
+                             Dim aim As Integer = Input.tmpMouseX
                              Drag(200)
                              Assert.True(body.bonescale(1).x > 1)
                              Assert.Equal(1, body.bonescale(1).z)
@@ -120,7 +120,7 @@ Public Class PickTests
                              Assert.Equal({1.0F, 1.0F, 1.0F}, {s.x, s.y, s.z})
                              Dim scaled As Single = body.bonescale(1).x
                              setlock(True)
-                             Input.cursorx = aim
+                             Input.tmpMouseX = aim
                              Drag(200)
                              setlock(False)
                              Assert.Equal(scaled, body.bonescale(1).x)

@@ -83,7 +83,7 @@ Public Class ParticleTests
                          MakerApp.PointAt(0.5, 0.46)
                          Tick(True)
                          Assert.Equal("y", stuff.action)
-                         Input.cursorx += 10
+                         Input.tmpMouseX += 10
                          Tick(True)
                          Tick(True)
                          Tick(False, True)

@@ -25,7 +25,7 @@ Public Class ViewTests
                          Input.button2 = True : Input.mousex = 10
                          MoveTheCamera() : MoveTheCamera() : MoveTheCamera()
                          Input.button2 = False : Input.mousex = 0
-                         Assert.Equal(91, Input.camerayaw, 2)
+                         Assert.Equal(91, Input.rotate, 2)
                          f.TabControl1.SelectedTab = f.Parts : f.stopothertimers()
                      End Sub)
     End Sub
